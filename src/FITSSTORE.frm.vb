@@ -8,7 +8,7 @@ Partial Public Class fmAP301
     ''' modally. Any failure jumps to ErrorHandle, reports through ErrorProc and skips the
     ''' preview.
     ''' </summary>
-    Private Sub PrintDailyRptByCYT(psOPDate As String)
+    Private Sub PrintDailyRptByLANRAREL(psOPDate As String)
         On Error GoTo ErrorHandle
         Dim lsClassType As String = ""
         Dim lnCounter As Integer = 0
@@ -1092,7 +1092,7 @@ ExitHandle:
         Me.Cursor = Cursors.Default
         Exit Sub
 ErrorHandle:
-        ErrorProc("fmAP301_PrintDailyRptByCYT")
+        ErrorProc("fmAP301_PrintDailyRptByLANRAREL")
         GoTo ExitHandle
         Resume Next
     End Sub

@@ -60,7 +60,6 @@ Partial Public Class fmAP301
     Friend WithEvents cmdPrint_M As Button
 
     'Declare Strings
-    Dim mvShiftReportByPOSID As String
 
     '匯總記錄
     Dim muDaySum As udt_DaySum
