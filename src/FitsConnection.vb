@@ -100,6 +100,7 @@ Public Class FitsConnection
 
     ''' <summary>The quoted literal a date column compares with: 'YYYY/MM/DD' (with the time when given).</summary>
     Public Function QuotDate(ByVal pvDate As Object) As String
+        If TypeOf pvDate Is Date Then pvDate = CDate(pvDate).ToString("yyyy/MM/dd HH:mm:ss")
         Dim ls As String = Trim(pvDate & "")
         If ls.Length = 8 AndAlso IsNumeric(ls) Then ls = ls.Substring(0, 4) & "/" & ls.Substring(4, 2) & "/" & ls.Substring(6, 2)
         If IsDate(ls) Then

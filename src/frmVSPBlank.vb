@@ -73,22 +73,26 @@ Public Class frmVSPBlank
         Return False
     End Function
 
-    ''' <summary>The lines as an HTML table: cells split at "#", a row's end ";" left off.</summary>
+    ''' <summary>The lines as an HTML table: cells split at "#", a row's end ";" left off; a line of one cell spans the piCols columns.</summary>
     Private Sub WriteHTML()
         Dim sb As New StringBuilder
-        sb.AppendLine("<html><head><meta charset=""utf-8""><title>" & Net.WebUtility.HtmlEncode(msHeader) & "</title></head><body><table>")
+        sb.AppendLine("<html><head><meta charset=""utf-8""><title>" & HtmlText(msHeader) & "</title></head><body><table>")
         For Each lsLine As String In msFGLines
             Dim la() As String = lsLine.TrimEnd(";"c, " "c).Split("#"c)
             sb.Append("<tr>")
             For j As Integer = 0 To la.Length - 1
-                Dim lsSpan As String = IIf(j = la.Length - 1 AndAlso la.Length < miCols, " colspan=""" & (miCols - j) & """", "")
-                sb.Append("<td" & lsSpan & ">" & Net.WebUtility.HtmlEncode(la(j)) & "</td>")
+                Dim lsSpan As String = IIf(la.Length = 1, " colspan=""" & miCols & """", "")
+                sb.Append("<td" & lsSpan & ">" & HtmlText(la(j)) & "</td>")
             Next
             sb.AppendLine("</tr>")
         Next
         sb.AppendLine("</table></body></html>")
         File.WriteAllText(msHTMLFile, sb.ToString, New UTF8Encoding(False))
     End Sub
+
+    Private Function HtmlText(ByVal psText As String) As String
+        Return psText.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
     Private Sub vsp_EndDocEvent(ByVal sender As Object, ByVal e As EventArgs) Handles vsp.EndDocEvent
         If msHTMLFile <> "" Then WriteHTML()
