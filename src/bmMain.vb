@@ -40,10 +40,12 @@ Public Module bmMain
             frmMsg.ShowMsg(_T("資料庫連線錯誤") & ":" & gCntStr, "", False)
             Exit Sub
         End If
-        Dim lsProg As String = IIf(psArgs.Length > 0, UCase(psArgs(0) & ""), "AP301")
+        Dim lsProg As String = If(psArgs.Length > 0, UCase(psArgs(0) & ""), "AP301")
         Select Case lsProg
             Case "AP303"
                 Application.Run(New fmAP303)
+            Case "AP301"
+                Application.Run(New fmAP301)
             Case Else
                 WriteLog("unknown program: " & lsProg)
         End Select

@@ -83,7 +83,7 @@ L1:
     ''' Prints the cash-machine check list for the date in txtDateB: one row per check, then four
     ''' grand totals.
     ''' </summary>
-    Private Sub cmdAVMPayCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdAVMPayCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAVMPayCheck.Click
         On Error GoTo L1
         Dim vPre As New frmVSPBlank
 
@@ -207,7 +207,7 @@ L1:
         SetChkSetting(sender, "")
     End Sub
 
-    Private Sub chkNoDeptTotal_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkNoDeptTotal_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkNoDeptTotal.CheckedChanged
         SetChkSetting(sender, "")
     End Sub
 
@@ -227,7 +227,7 @@ L1:
         SetChkSetting(sender, "")
     End Sub
 
-    Private Sub chkNoDiscountDetail_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkNoDiscountDetail_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkNoDiscountDetail.CheckedChanged
         SetChkSetting(sender, "")
     End Sub
 

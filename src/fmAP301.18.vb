@@ -4,7 +4,7 @@ Option Explicit On
 Partial Public Class fmAP301
     Inherits System.Windows.Forms.Form
 
-    Private Sub cmdPrintD1_Click(sender As Object, e As System.EventArgs)
+    Private Sub cmdPrintD1_Click(sender As Object, e As System.EventArgs) Handles cmdPrintD1.Click
 
         Dim sPayType1 As String, sPayType2 As String
         Dim sPayType3 As String, sPayType4 As String

@@ -20,7 +20,7 @@ Partial Public Class fmAP301
 	''' Builds the area sales report for the date in txtDateB and shows it in a modal preview. It
 	''' has an area table, a side band of invoice, expense and item blocks, and a signature line.
 	''' </summary>
-	Private Sub cmdPrint_M_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub cmdPrint_M_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint_M.Click
 		'分區營業日報表
 		On Error GoTo ErrorHandler '啟動 Procedure 的錯誤處理程序
 
