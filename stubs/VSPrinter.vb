@@ -59,6 +59,7 @@ Namespace AxVSPrinter8Lib
         Private mdColumnTop As Double
         Private miColumn As Integer = 1
         Private mOrientation As VSPrinter8Lib.OrientationSettings
+        Private msLastTable As String = ""
 
         Public Event EndDocEvent As EventHandler
 
@@ -130,6 +131,7 @@ Namespace AxVSPrinter8Lib
             mdColumnTop = MarginTop
             miColumn = 1
             PreviewPage = 1
+            msLastTable = ""
             Invalidate()
         End Sub
 
@@ -139,6 +141,7 @@ Namespace AxVSPrinter8Lib
             CurrentY = MarginTop
             CurrentX = MarginLeft
             mdColumnTop = MarginTop
+            msLastTable = ""
         End Sub
 
         Public Sub EndDoc()
@@ -184,16 +187,22 @@ Namespace AxVSPrinter8Lib
                 Place(New VspItem With {.X = ColumnLeft, .X2 = PageWidth - MarginRight, .Text = value & ""}, ldHeight - SpaceBefore)
                 CurrentY += ldHeight - SpaceBefore
                 CurrentX = ColumnLeft
+                msLastTable = ""
             End Set
         End Property
 
-        ''' <summary>Setting it prints the text at CurrentX, CurrentY without ending the line.</summary>
+        ''' <summary>Setting it prints the text at CurrentX, CurrentY; only a line break in it ends the line.</summary>
         Public Property CtlText As String
             Get
                 Return ""
             End Get
             Set(ByVal value As String)
-                Place(New VspItem With {.X = CurrentX, .X2 = PageWidth - MarginRight, .Text = value & ""}, LineHeight)
+                Dim ls As String = value & ""
+                Place(New VspItem With {.X = CurrentX, .X2 = PageWidth - MarginRight, .Text = ls.TrimEnd(vbCr(0), vbLf(0))}, LineHeight)
+                If ls.EndsWith(vbLf) Then
+                    CurrentY += LineHeight
+                    CurrentX = ColumnLeft
+                End If
             End Set
         End Property
 
@@ -205,7 +214,8 @@ Namespace AxVSPrinter8Lib
         ''' <summary>
         ''' Prints a table: psFormat gives each column's alignment (&lt; &gt; ^) and width, the
         ''' header's and body's rows end with TableSep's second character, their cells are split by
-        ''' its first.
+        ''' its first. A header that heads the table just before on the page (or was its body) is
+        ''' not printed again, so rows added one call each read as one table.
         ''' </summary>
         Public Sub AddTable(ByVal psFormat As String, ByVal psHeader As String, ByVal psBody As String, Optional ByVal pHdrColor As Object = Nothing, Optional ByVal pBodyColor As Object = Nothing, Optional ByVal pAutoFit As Object = Nothing)
             Dim lcCol As String = Strings.Left(TableSep & "|", 1)
@@ -225,7 +235,10 @@ Namespace AxVSPrinter8Lib
                 Next
                 ldWidths(j) = IIf(lsDigits = "", 1000, Val(lsDigits))
             Next
-            For Each lsPart As String In New String() {psHeader & "", psBody & ""}
+            Dim lsHeader As String = psHeader & ""
+            If lsHeader = msLastTable Then lsHeader = ""
+            msLastTable = If(psHeader & "" <> "", psHeader & "", psBody & "")
+            For Each lsPart As String In New String() {lsHeader, psBody & ""}
                 For Each lsRow As String In Split(lsPart, lcRow)
                     If lsRow = "" Then Continue For
                     Place(New VspItem With {.X = ColumnLeft, .Cells = Split(lsRow, lcCol), .Widths = ldWidths, .Aligns = lsAligns}, LineHeight)
