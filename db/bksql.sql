@@ -152,6 +152,9 @@ CREATE TABLE OCheck (
     CheckAmt   numeric NOT NULL DEFAULT 0,
     CashAmt    numeric NOT NULL DEFAULT 0,
     DeductAmt  numeric NOT NULL DEFAULT 0,
+    PrePayAmt  numeric NOT NULL DEFAULT 0,
+    RoomAmt    numeric NOT NULL DEFAULT 0,
+    MiscAmt    numeric NOT NULL DEFAULT 0,
     PayAmt1    numeric NOT NULL DEFAULT 0,
     PayAmt2    numeric NOT NULL DEFAULT 0,
     PayAmt3    numeric NOT NULL DEFAULT 0,
@@ -224,9 +227,11 @@ CREATE TABLE PO_H (
 );
 
 CREATE TABLE RptTimeSet (
+    ListNo      integer NOT NULL DEFAULT 0,
     RptTimeName varchar(20) NOT NULL DEFAULT '',
     TimeB       varchar(10) NOT NULL DEFAULT '',
-    TimeE       varchar(10) NOT NULL DEFAULT ''
+    TimeE       varchar(10) NOT NULL DEFAULT '',
+    Remark      varchar(100) NOT NULL DEFAULT ''
 );
 
 CREATE TABLE Shift (

@@ -1,4 +1,4 @@
-''' <summary>One day of sales (2026/11/20) for the daily reports: three checks, their orders, invoices and a stored-value card.</summary>
+''' <summary>One day of sales (2026/11/20) for the daily reports: three checks (and two of the cash machine), their orders, invoices and a stored-value card.</summary>
 Public Module DailyData
     Public Const Day As String = "2026/11/20"
 
@@ -16,6 +16,8 @@ Public Module DailyData
              " ('2026-11-20', '0001', '2026/11/20', '12:10:00', '01', '1', '早班', 'U1', '1', 'A1', 2, 640, 64, 0, 0, 704, 704, 0, 0, '')," &
              " ('2026-11-20', '0002', '2026/11/20', '13:30:00', '01', '1', '早班', 'U1', '2', 'A2', 3, 900, 90, 40, 0, 950, 0, 950, 0, '1')," &
              " ('2026-11-20', '0003', '2026/11/20', '19:05:00', '01', '2', '晚班', 'U2', '9', '外帶', 1, 80, 0, 0, 0, 80, 30, 0, 50, '2')",
+             "insert into OCheck (OPDate, CheckNo, CheckDate, ShiftID, ShiftName, CheckAmt, PrePayAmt, RoomAmt, MiscAmt) values" &
+             " ('2026-11-21', 'M00000101', '2026/11/20', 'M', 'AVM', 350, 500, 100, 50), ('2026-11-21', 'M00000102', '2026/11/20', '3', 'AVM', 120, 200, 80, 0)",
              "insert into OrderH (OPDate, CheckNo, OrderNo, OrderPID, BillTime, POSID, ShiftID, TblNo, TblName, OrderAmt, CustTotal) values" &
              " ('2026-11-20', '0001', '1', 'P1', '12:10:00', '01', '1', '1', 'A1', 640, 2)," &
              " ('2026-11-20', '0002', '2', 'P2', '13:30:00', '01', '1', '2', 'A2', 900, 3)," &
@@ -31,4 +33,16 @@ Public Module DailyData
              "insert into Invoice (OPDate, InvDate, InvNo, InvAmt, CheckNo, POSID, DelMark) values ('2026-11-20', '2026-11-20', 'AB00000004', 100, '0009', '01', 'X')",
              "insert into VCardLog (TxnDate, CardNo, TxnType, TxnAmt, TxnPoint, RefCheckNo) values ('2026-11-20', 'C1', 'S', 500, 5, '0001')")
     End Sub
+
+    ''' <summary>Runs a report button of fmAP301 on the day; its last preview comes back (Nothing when none).</summary>
+    Public Function Report(ByVal pButton As Func(Of fmAP301, Button), Optional ByVal psDate As String = Day) As Shown
+        Run(Sub()
+                Dim frm As New fmAP301
+                frm.Show()
+                frm.txtDateB.Text = psDate
+                pButton(frm).PerformClick()
+                frm.Close()
+            End Sub)
+        Return DialogsOf(Of frmVSPBlank)().LastOrDefault()
+    End Function
 End Module

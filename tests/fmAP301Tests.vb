@@ -44,25 +44,13 @@ Public Class fmAP301DailyTests
         DailyData.Load()
     End Sub
 
-    ''' <summary>Runs a report button of fmAP301 on the test day; its last preview comes back (Nothing when none).</summary>
-    Private Function Report(ByVal pButton As Func(Of fmAP301, Button), Optional ByVal psDate As String = DailyData.Day) As Shown
-        Run(Sub()
-                Dim frm As New fmAP301
-                frm.Show()
-                frm.txtDateB.Text = psDate
-                pButton(frm).PerformClick()
-                frm.Close()
-            End Sub)
-        Return DialogsOf(Of frmVSPBlank)().LastOrDefault()
-    End Function
-
     Private Function Lines(ByVal pShown As Shown) As List(Of String)
         Return CType(pShown.Form, frmVSPBlank).FGLines
     End Function
 
     <Fact>
     Public Sub A4DailyReport()
-        Dim lLines = Lines(Report(Function(f) f.cmdPrint))
+        Dim lLines = Lines(DailyData.Report(Function(f) f.cmdPrint))
         Assert.Contains("K1-廚房#1,500#93%#", lLines)
         Assert.Contains("早班#1,654#5#331;", lLines)
         Assert.Contains("0003#80##簽帳+現金30;", lLines)
@@ -72,7 +60,7 @@ Public Class fmAP301DailyTests
 
     <Fact>
     Public Sub SlipDailyReport8cm()
-        Dim lLines = Lines(Report(Function(f) f.cmdPrintS))
+        Dim lLines = Lines(DailyData.Report(Function(f) f.cmdPrintS))
         ' No bill printer is installed here: the code says so and prints on the form's device.
         Assert.StartsWith("帳單印表機未設定", DialogsOf(Of frmMsg)()(0).Texts(0))
         Assert.Contains("晚班#80#1#80;", lLines)
@@ -83,7 +71,7 @@ Public Class fmAP301DailyTests
     Public Sub SlipDailyReport58mm()
         SaveSetting("AP7", "KP", "PrintCheck58mm", "Y")
         Try
-            Dim lShown As Shown = Report(Function(f) f.cmdPrintS)
+            Dim lShown As Shown = DailyData.Report(Function(f) f.cmdPrintS)
             Assert.Contains("早班#1,654#5#331;", Lines(lShown))
             Assert.Matches("收銀現金 +1筆 +734", lShown.PageText)
         Finally
@@ -95,7 +83,7 @@ Public Class fmAP301DailyTests
     Public Sub LanrarelLayout()
         gvCustApp = "LANRAREL"
         Try
-            Dim lsText As String = Report(Function(f) f.cmdPrint).PageText
+            Dim lsText As String = DailyData.Report(Function(f) f.cmdPrint).PageText
             Assert.Contains("營業彙整總表", lsText)
             Assert.Matches("內用 +2 +1,654", lsText)
             Assert.Contains("有效金額 1,734", lsText)
@@ -107,11 +95,50 @@ Public Class fmAP301DailyTests
 
     <Fact>
     Public Sub WrongDateSaysSoAndPrintsNothing()
-        Report(Function(f) f.cmdPrint, "2026/13/45")
+        DailyData.Report(Function(f) f.cmdPrint, "2026/13/45")
         Assert.Equal("請輸入正確日期", DialogsOf(Of frmMsg)()(0).Texts(0))
         Assert.Empty(DialogsOf(Of frmVSPBlank)())
-        Report(Function(f) f.cmdPrintS, "")
+        DailyData.Report(Function(f) f.cmdPrintS, "")
         Assert.Equal("請輸入正確日期", DialogsOf(Of frmMsg)()(0).Texts(0))
         Assert.Empty(DialogsOf(Of frmVSPBlank)())
+    End Sub
+End Class
+
+Public Class fmAP301OtherReportTests
+    Public Sub New()
+        DailyData.Load()
+    End Sub
+
+    <Fact>
+    Public Sub BillDetail()
+        Dim lLines = CType(DailyData.Report(Function(f) f.cmdPrintD1).Form, frmVSPBlank).FGLines
+        ' Each shift's checks, then its subtotal; the last shift's line is the day's total.
+        Assert.Contains("2026/11/20|1|0002|900|90|40|0|0|950|0|950|0|0|0|0|A2|AB00000002;", lLines)
+        Assert.Contains("2026/11/20|1|小計|1540|154|40|0|0|1654|704|950|0|0|0|0||;", lLines)
+        Assert.Contains("2026/11/20|2|合計|80|0|0|0|0|80|30|0|50|0|0|0||;", lLines)
+        DailyData.Report(Function(f) f.cmdPrintD1, "")
+        Assert.Equal("請指定帳務日期", DialogsOf(Of frmMsg)()(0).Texts(0))
+        Assert.Empty(DialogsOf(Of frmVSPBlank)())
+    End Sub
+
+    <Fact>
+    Public Sub ZoneReport()
+        Dim lLines = CType(DailyData.Report(Function(f) f.cmdPrint_M).Form, frmVSPBlank).FGLines
+        Assert.Contains("內用|2|5|1,540|0|154|0|40|1,654|0|0|0|1,654|704|950|0|0|0;", lLines)
+        Assert.Contains("外帶|1|1|80|0|0|0|0|80|0|0|0|80|30|0|50|0|0;", lLines)
+        Assert.Contains("合計|3|6|1,620|0|154|0|40|1,734|0|0|0|1,734|734|950|50|0|0;", lLines)
+        Assert.Contains("作廢張數: 1 金額:100", lLines)
+    End Sub
+
+    <Fact>
+    Public Sub CashCheckList()
+        Dim lsText As String = DailyData.Report(Function(f) f.cmdAVMPayCheck).PageText
+        ' Only the cash machine's checks of the day (shift M or shift name AVM), by CheckDate.
+        Assert.Matches("0101 +350 +500 +100 +50", lsText)
+        Assert.Contains("營業總額: 470", lsText)
+        Assert.Contains("收鈔總額: 700", lsText)
+        Assert.Contains("退鈔總額: 180", lsText)
+        DailyData.Report(Function(f) f.cmdAVMPayCheck, "2026/11/31")
+        Assert.Equal("請輸入正確日期", DialogsOf(Of frmMsg)()(0).Texts(0))
     End Sub
 End Class
