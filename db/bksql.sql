@@ -244,3 +244,6 @@ CREATE TABLE Cust (
     CustName varchar(60) NOT NULL DEFAULT '',
     VIPNo    varchar(20) NOT NULL DEFAULT ''
 );
+
+-- The head-office host this machine's stand-in serves (stubs/AR01Host), never the code's own address.
+INSERT INTO xxParam (ParamName, ParamValue) VALUES ('AR01HostIP', '127.0.0.1'), ('AR01Port', '3600');
