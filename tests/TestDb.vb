@@ -9,9 +9,11 @@ Imports System.Threading
 Public Module TestDb
     Private mbInit As Boolean
 
-    ''' <summary>Sets the globals and opens goFC from App.config, as the start does.</summary>
+    ''' <summary>Sets the globals and opens goFC from App.config, as the start does; the saved AP7 settings start empty.</summary>
     Public Sub Init()
         If mbInit Then Exit Sub
+        If GetAllSettings("AP7", "AP301") IsNot Nothing OrElse GetAllSettings("AP7", "AP303") IsNot Nothing OrElse
+           GetAllSettings("AP7", "KP") IsNot Nothing Then DeleteSetting("AP7")
         Assert.True(bmMain.InitGlobals(), "database not open: " & gCntStr)
         mbInit = True
     End Sub
