@@ -141,6 +141,7 @@ Namespace AxVSPrinter8Lib
             CurrentY = MarginTop
             CurrentX = MarginLeft
             mdColumnTop = MarginTop
+            miColumn = 1
             msLastTable = ""
         End Sub
 
@@ -155,17 +156,32 @@ Namespace AxVSPrinter8Lib
             End Get
         End Property
 
-        Private ReadOnly Property ColumnLeft As Double
+        Private ReadOnly Property ColumnWidth As Double
             Get
-                If Columns <= 1 Then Return MarginLeft
-                Dim ldWidth As Double = (PageWidth - MarginLeft - MarginRight - ColumnSpacing * (Columns - 1)) / Columns
-                Return MarginLeft + (miColumn - 1) * (ldWidth + ColumnSpacing)
+                Return (PageWidth - MarginLeft - MarginRight - ColumnSpacing * (Math.Max(1, Columns) - 1)) / Math.Max(1, Columns)
             End Get
         End Property
 
+        Private ReadOnly Property ColumnLeft As Double
+            Get
+                Return MarginLeft + (miColumn - 1) * (ColumnWidth + ColumnSpacing)
+            End Get
+        End Property
+
+        ''' <summary>Puts the item at CurrentY; when it does not fit, in the next column or on a new page.</summary>
         Private Function Place(ByVal pItem As VspItem, ByVal pdHeight As Double) As VspItem
             If mPages.Count = 0 Then StartDoc()
-            If CurrentY + pdHeight > PageHeight - MarginBottom AndAlso CurrentY > MarginTop Then NewPage()
+            If CurrentY + pdHeight > PageHeight - MarginBottom AndAlso CurrentY > MarginTop Then
+                Dim ldLeft As Double = ColumnLeft
+                If miColumn < Columns Then
+                    miColumn += 1
+                    CurrentY = MarginTop
+                Else
+                    NewPage()
+                End If
+                pItem.X += ColumnLeft - ldLeft
+                pItem.X2 += ColumnLeft - ldLeft
+            End If
             pItem.Y = CurrentY
             pItem.FontSize = FontSize
             pItem.Bold = FontBold
@@ -184,7 +200,7 @@ Namespace AxVSPrinter8Lib
                 Dim la() As String = Split(value & "", vbCrLf)
                 Dim ldHeight As Double = SpaceBefore + la.Length * LineHeight
                 CurrentY += SpaceBefore
-                Place(New VspItem With {.X = ColumnLeft, .X2 = PageWidth - MarginRight, .Text = value & ""}, ldHeight - SpaceBefore)
+                Place(New VspItem With {.X = ColumnLeft, .X2 = ColumnLeft + ColumnWidth, .Text = value & ""}, ldHeight - SpaceBefore)
                 CurrentY += ldHeight - SpaceBefore
                 CurrentX = ColumnLeft
                 msLastTable = ""
@@ -198,7 +214,7 @@ Namespace AxVSPrinter8Lib
             End Get
             Set(ByVal value As String)
                 Dim ls As String = value & ""
-                Place(New VspItem With {.X = CurrentX, .X2 = PageWidth - MarginRight, .Text = ls.TrimEnd(vbCr(0), vbLf(0))}, LineHeight)
+                Place(New VspItem With {.X = CurrentX, .X2 = ColumnLeft + ColumnWidth, .Text = ls.TrimEnd(vbCr(0), vbLf(0))}, LineHeight)
                 If ls.EndsWith(vbLf) Then
                     CurrentY += LineHeight
                     CurrentX = ColumnLeft
@@ -292,7 +308,7 @@ Namespace AxVSPrinter8Lib
             MyBase.OnPaint(e)
             If PreviewPage < 1 OrElse PreviewPage > mPages.Count Then Return
             Dim g As Graphics = e.Graphics
-            Dim ldScale As Double = Math.Min(1 / 15, (Width - 20) / PageWidth)
+            Dim ldScale As Double = Math.Min(Math.Min(1 / 15, (Width - 20) / PageWidth), (Height - 20) / PageHeight)
             Dim P = Function(v As Double) CSng(10 + v * ldScale)
             g.FillRectangle(Brushes.White, 10, 10, CSng(PageWidth * ldScale), CSng(PageHeight * ldScale))
             For Each lItem In mPages(PreviewPage - 1)
