@@ -54,14 +54,24 @@ Public Class FitsConnection
     ''' </summary>
     Public Function Execute(Optional ByVal psSQL As String = "", Optional ByRef piRecAffected As Integer = 0) As FitsRS
         If psSQL = "" Then psSQL = SQL
-        piRecAffected = 0
-        If Not mbOpen Then
-            piRecAffected = -1
-            WriteLog("DB not open: " & psSQL)
-            Return New FitsRS()
-        End If
+        If Not mbOpen Then WriteLog("DB not open: " & psSQL)
+        Return Run(psSQL, {}, piRecAffected)
+    End Function
+
+    ''' <summary>Runs psSQL with its values as the parameters @p0, @p1 ... in order.</summary>
+    Public Function Query(ByVal psSQL As String, ParamArray pvParams() As Object) As FitsRS
+        Return Run(psSQL, pvParams, 0)
+    End Function
+
+    ''' <summary>Runs psSQL with the parameters @p0, @p1 ...; a failure is logged and gives no rows and piRecAffected -1.</summary>
+    Private Function Run(ByVal psSQL As String, ByVal pvParams() As Object, ByRef piRecAffected As Integer) As FitsRS
+        piRecAffected = -1
+        If Not mbOpen Then Return New FitsRS()
         Try
             Using cmd As New NpgsqlCommand(psSQL, mCnt)
+                For i As Integer = 0 To pvParams.Length - 1
+                    cmd.Parameters.AddWithValue("p" & i, If(pvParams(i), DBNull.Value))
+                Next
                 Using rdr As NpgsqlDataReader = cmd.ExecuteReader()
                     Dim rs As New FitsRS(rdr)
                     rdr.Close()
@@ -70,26 +80,7 @@ Public Class FitsConnection
                 End Using
             End Using
         Catch ex As Exception
-            piRecAffected = -1
             WriteErr(ex, "Execute", psSQL)
-            Return New FitsRS()
-        End Try
-    End Function
-
-    ''' <summary>Runs psSQL with its values as the parameters @p0, @p1 ... in order.</summary>
-    Public Function Query(ByVal psSQL As String, ParamArray pvParams() As Object) As FitsRS
-        If Not mbOpen Then Return New FitsRS()
-        Try
-            Using cmd As New NpgsqlCommand(psSQL, mCnt)
-                For i As Integer = 0 To pvParams.Length - 1
-                    cmd.Parameters.AddWithValue("p" & i, If(pvParams(i), DBNull.Value))
-                Next
-                Using rdr As NpgsqlDataReader = cmd.ExecuteReader()
-                    Return New FitsRS(rdr)
-                End Using
-            End Using
-        Catch ex As Exception
-            WriteErr(ex, "Query", psSQL)
             Return New FitsRS()
         End Try
     End Function
@@ -100,14 +91,9 @@ Public Class FitsConnection
 
     ''' <summary>The quoted literal a date column compares with: 'YYYY/MM/DD' (with the time when given).</summary>
     Public Function QuotDate(ByVal pvDate As Object) As String
-        If TypeOf pvDate Is Date Then pvDate = CDate(pvDate).ToString("yyyy/MM/dd HH:mm:ss")
-        Dim ls As String = Trim(pvDate & "")
-        If ls.Length = 8 AndAlso IsNumeric(ls) Then ls = ls.Substring(0, 4) & "/" & ls.Substring(4, 2) & "/" & ls.Substring(6, 2)
-        If IsDate(ls) Then
-            Dim ld As Date = CDate(ls)
-            If ld.TimeOfDay.Ticks = 0 Then Return "'" & ld.ToString("yyyy/MM/dd") & "'"
-            Return "'" & ld.ToString("yyyy/MM/dd HH:mm:ss") & "'"
-        End If
+        If TypeOf pvDate Is Date Then Return "'" & DateText(CDate(pvDate)) & "'"
+        Dim ls As String = DateNorm(pvDate)
+        If IsDate(ls) Then Return "'" & DateText(CDate(ls)) & "'"
         Return QuotStr(ls, False)
     End Function
 
@@ -125,15 +111,8 @@ Public Class FitsConnection
 
     ''' <summary>Deletes the row of psTable whose rno is plRNo; True when one was deleted.</summary>
     Public Function DelByRNo(ByVal psTable As String, ByVal plRNo As Long) As Boolean
-        If Not mbOpen Then Return False
-        Try
-            Using cmd As New NpgsqlCommand("delete from " & psTable & " where rno = @rno", mCnt)
-                cmd.Parameters.AddWithValue("rno", plRNo)
-                Return cmd.ExecuteNonQuery() > 0
-            End Using
-        Catch ex As Exception
-            WriteErr(ex, "DelByRNo", psTable)
-            Return False
-        End Try
+        Dim liAffected As Integer
+        Run("delete from " & psTable & " where rno = @p0", {plRNo}, liAffected)
+        Return liAffected > 0
     End Function
 End Class

@@ -32,11 +32,7 @@ Public Class FitsRS
 
     Private Function ValueText(ByVal pv As Object) As String
         If pv Is Nothing OrElse IsDBNull(pv) Then Return ""
-        If TypeOf pv Is Date Then
-            Dim ld As Date = CDate(pv)
-            If ld.TimeOfDay.Ticks = 0 Then Return ld.ToString("yyyy/MM/dd")
-            Return ld.ToString("yyyy/MM/dd HH:mm:ss")
-        End If
+        If TypeOf pv Is Date Then Return DateText(CDate(pv))
         If TypeOf pv Is Boolean Then Return IIf(CBool(pv), "1", "0")
         Return Convert.ToString(pv, Globalization.CultureInfo.InvariantCulture)
     End Function

@@ -52,9 +52,8 @@ Public Module bmBase
         Dim lsFmt As String = psFmt.Replace("YYYY", "yyyy").Replace("YY", "yy").Replace("DD", "dd")
         If pv Is Nothing OrElse IsDBNull(pv) Then pv = ""
         If lsFmt.IndexOfAny("yd".ToCharArray) >= 0 OrElse lsFmt.Contains("HH") Then
-            Dim ls As String = Trim(pv & "")
             If TypeOf pv Is Date Then Return CDate(pv).ToString(lsFmt)
-            If ls.Length = 8 AndAlso IsNumeric(ls) Then ls = ls.Substring(0, 4) & "/" & ls.Substring(4, 2) & "/" & ls.Substring(6, 2)
+            Dim ls As String = DateNorm(pv)
             If IsDate(ls) Then Return CDate(ls).ToString(lsFmt)
             Return ls
         End If
@@ -97,10 +96,21 @@ Public Module bmBase
         Return Space(piLen - TextWidth(ls)) & ls
     End Function
 
-    Public Function CVDate(ByVal pv As Object) As Date
+    ''' <summary>The text of pv trimmed, a date given as YYYYMMDD written YYYY/MM/DD.</summary>
+    Friend Function DateNorm(ByVal pv As Object) As String
         Dim ls As String = Trim(pv & "")
         If ls.Length = 8 AndAlso IsNumeric(ls) Then ls = ls.Substring(0, 4) & "/" & ls.Substring(4, 2) & "/" & ls.Substring(6, 2)
-        Return CDate(ls)
+        Return ls
+    End Function
+
+    ''' <summary>A date as the program writes it: YYYY/MM/DD, with the time when it has one.</summary>
+    Friend Function DateText(ByVal pd As Date) As String
+        If pd.TimeOfDay.Ticks = 0 Then Return pd.ToString("yyyy/MM/dd")
+        Return pd.ToString("yyyy/MM/dd HH:mm:ss")
+    End Function
+
+    Public Function CVDate(ByVal pv As Object) As Date
+        Return CDate(DateNorm(pv))
     End Function
 
     ''' <summary>The day of the week of the date, as one Chinese character.</summary>
