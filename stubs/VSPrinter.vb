@@ -79,7 +79,6 @@ Namespace AxVSPrinter8Lib
         Public Property PageWidth As Double = 11906
         Public Property PageHeight As Double = 16838
         Public Property TableSep As String = "|;"
-        Public Property Columns As Integer = 1
         Public Property ColumnSpacing As Double = 180
         Public Property PhysicalPage As Boolean
         Public Property Device As String = ""
@@ -111,13 +110,25 @@ Namespace AxVSPrinter8Lib
             End Get
         End Property
 
-        ''' <summary>The column that text goes into; choosing one starts again at its top.</summary>
+        Private miColumns As Integer = 1
+
+        ''' <summary>The count of columns the text flows in; they start at the height where it is set.</summary>
+        Public Property Columns As Integer
+            Get
+                Return miColumns
+            End Get
+            Set(ByVal value As Integer)
+                miColumns = value
+                mdColumnTop = CurrentY
+            End Set
+        End Property
+
+        ''' <summary>The column that text goes into; choosing one starts again at the columns' top.</summary>
         Public Property CurrentColumn As Integer
             Get
                 Return miColumn
             End Get
             Set(ByVal value As Integer)
-                If miColumn = 1 AndAlso value <> 1 Then mdColumnTop = Math.Min(mdColumnTop, CurrentY)
                 miColumn = value
                 CurrentY = mdColumnTop
             End Set
@@ -125,18 +136,16 @@ Namespace AxVSPrinter8Lib
 
         Public Sub StartDoc()
             mPages.Clear()
-            mPages.Add(New List(Of VspItem))
-            CurrentY = MarginTop
-            CurrentX = MarginLeft
-            mdColumnTop = MarginTop
-            miColumn = 1
+            StartPage()
             PreviewPage = 1
-            msLastTable = ""
             Invalidate()
         End Sub
 
         Public Sub NewPage()
-            If mPages.Count = 0 Then StartDoc() : Return
+            If mPages.Count = 0 Then StartDoc() Else StartPage()
+        End Sub
+
+        Private Sub StartPage()
             mPages.Add(New List(Of VspItem))
             CurrentY = MarginTop
             CurrentX = MarginLeft
@@ -175,7 +184,7 @@ Namespace AxVSPrinter8Lib
                 Dim ldLeft As Double = ColumnLeft
                 If miColumn < Columns Then
                     miColumn += 1
-                    CurrentY = MarginTop
+                    CurrentY = mdColumnTop
                 Else
                     NewPage()
                 End If
