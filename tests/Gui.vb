@@ -8,6 +8,13 @@ Public Class Shown
     Public Texts As New List(Of String)
     ''' <summary>The preview's pages as text (frmVSPBlank and frmPrint).</summary>
     Public PageText As String = ""
+
+    ''' <summary>The lines the report gave the preview's AddFGLine.</summary>
+    Public ReadOnly Property Lines As List(Of String)
+        Get
+            Return CType(Form, frmVSPBlank).FGLines
+        End Get
+    End Property
 End Class
 
 ''' <summary>

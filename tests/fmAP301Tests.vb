@@ -44,13 +44,9 @@ Public Class fmAP301DailyTests
         DailyData.Load()
     End Sub
 
-    Private Function Lines(ByVal pShown As Shown) As List(Of String)
-        Return CType(pShown.Form, frmVSPBlank).FGLines
-    End Function
-
     <Fact>
     Public Sub A4DailyReport()
-        Dim lLines = Lines(DailyData.Report(Function(f) f.cmdPrint))
+        Dim lLines = DailyData.Report(Function(f) f.cmdPrint).Lines
         Assert.Contains("K1-廚房#1,500#93%#", lLines)
         Assert.Contains("早班#1,654#5#331;", lLines)
         Assert.Contains("0003#80##簽帳+現金30;", lLines)
@@ -60,7 +56,7 @@ Public Class fmAP301DailyTests
 
     <Fact>
     Public Sub SlipDailyReport8cm()
-        Dim lLines = Lines(DailyData.Report(Function(f) f.cmdPrintS))
+        Dim lLines = DailyData.Report(Function(f) f.cmdPrintS).Lines
         ' No bill printer is installed here: the code says so and prints on the form's device.
         Assert.StartsWith("帳單印表機未設定", DialogsOf(Of frmMsg)()(0).Texts(0))
         Assert.Contains("晚班#80#1#80;", lLines)
@@ -72,7 +68,7 @@ Public Class fmAP301DailyTests
         SaveSetting("AP7", "KP", "PrintCheck58mm", "Y")
         Try
             Dim lShown As Shown = DailyData.Report(Function(f) f.cmdPrintS)
-            Assert.Contains("早班#1,654#5#331;", Lines(lShown))
+            Assert.Contains("早班#1,654#5#331;", lShown.Lines)
             Assert.Matches("收銀現金 +1筆 +734", lShown.PageText)
         Finally
             SaveSetting("AP7", "KP", "PrintCheck58mm", "")
@@ -111,7 +107,7 @@ Public Class fmAP301OtherReportTests
 
     <Fact>
     Public Sub BillDetail()
-        Dim lLines = CType(DailyData.Report(Function(f) f.cmdPrintD1).Form, frmVSPBlank).FGLines
+        Dim lLines = DailyData.Report(Function(f) f.cmdPrintD1).Lines
         ' Each shift's checks, then its subtotal; the last shift's line is the day's total.
         Assert.Contains("2026/11/20|1|0002|900|90|40|0|0|950|0|950|0|0|0|0|A2|AB00000002;", lLines)
         Assert.Contains("2026/11/20|1|小計|1540|154|40|0|0|1654|704|950|0|0|0|0||;", lLines)
@@ -123,7 +119,7 @@ Public Class fmAP301OtherReportTests
 
     <Fact>
     Public Sub ZoneReport()
-        Dim lLines = CType(DailyData.Report(Function(f) f.cmdPrint_M).Form, frmVSPBlank).FGLines
+        Dim lLines = DailyData.Report(Function(f) f.cmdPrint_M).Lines
         Assert.Contains("內用|2|5|1,540|0|154|0|40|1,654|0|0|0|1,654|704|950|0|0|0;", lLines)
         Assert.Contains("外帶|1|1|80|0|0|0|0|80|0|0|0|80|30|0|50|0|0;", lLines)
         Assert.Contains("合計|3|6|1,620|0|154|0|40|1,734|0|0|0|1,734|734|950|50|0|0;", lLines)

@@ -52,8 +52,8 @@ Public Class fmAP303Tests
             End Sub)
         Dim lPreviews = DialogsOf(Of frmPrint)()
         Assert.Equal(2, lPreviews.Count)
-        Dim lByQty As List(Of String) = CType(lPreviews(0).Form, frmPrint).FGLines
-        Dim lByAmt As List(Of String) = CType(lPreviews(1).Form, frmPrint).FGLines
+        Dim lByQty As List(Of String) = lPreviews(0).Lines
+        Dim lByAmt As List(Of String) = lPreviews(1).Lines
         ' By quantity the tea (6) leads the steak (3); by amount the steak (900) leads the tea (240).
         Assert.Contains(lByQty, Function(l) l.StartsWith("1#紅茶#飲料#6#40#240#21.1%"))
         Assert.Contains(lByQty, Function(l) l.StartsWith("2#牛排#主餐#3#300#900#78.9%"))
@@ -79,7 +79,7 @@ Public Class fmAP303Tests
                 frm.cmdPrint.PerformClick()
                 frm.Close()
             End Sub)
-        Dim lLines As List(Of String) = CType(DialogsOf(Of frmPrint)()(0).Form, frmPrint).FGLines
+        Dim lLines As List(Of String) = DialogsOf(Of frmPrint)()(0).Lines
         ' Only the kitchen (K1) lines count; the steak's scrap rate is 1 of 40 produced.
         Assert.Contains(lLines, Function(l) l = "1#牛排#主餐#3#300#900#100%#2.5%;")
         Assert.DoesNotContain(lLines, Function(l) l.Contains("紅茶"))
@@ -111,7 +111,7 @@ Public Class fmAP303Tests
             End Sub)
         ' No bill printer is installed here: the code says so and prints on the default device.
         Assert.Contains("帳單印表機未安裝:", DialogsOf(Of frmMsg)()(0).Texts(0))
-        Dim lLines As List(Of String) = CType(DialogsOf(Of frmVSPBlank)().Last().Form, frmVSPBlank).FGLines
+        Dim lLines As List(Of String) = DialogsOf(Of frmVSPBlank)().Last().Lines
         Assert.Contains(lLines, Function(l) l.StartsWith("1#牛排#900"))
         Assert.Contains(lLines, Function(l) l.StartsWith("2#紅茶#240"))
     End Sub
@@ -136,7 +136,7 @@ Public Class fmAP303Tests
                 frm.cmd2M.PerformClick()
                 frm.Close()
             End Sub)
-        Dim lLines As List(Of String) = CType(DialogsOf(Of frmPrint)().Last().Form, frmPrint).FGLines
+        Dim lLines As List(Of String) = DialogsOf(Of frmPrint)().Last().Lines
         ' This period (November) beside the whole month before it (October), banded by share.
         Assert.Contains("比較期間 : 2026/10/01至2026/10/31", lLines)
         Assert.Contains("牛排#900#78.95%#78.95%##紅茶#360#100.00%#100.00%#;", lLines)
