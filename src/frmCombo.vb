@@ -26,7 +26,7 @@ Public Class frmCombo
             Dim rs As FitsRS = goFC.Execute(psSQL)
             Do Until rs.EOF
                 frm.mCodes.Add(rs(0))
-                frm.lstItems.Items.Add(rs(0) & IIf(rs.FieldCount > 1, " " & rs(Math.Min(1, rs.FieldCount - 1)), ""))
+                frm.lstItems.Items.Add(rs(0) & If(rs.FieldCount > 1, " " & rs(1), ""))
                 rs.MoveNext()
             Loop
             frm.lstItems.SelectedIndex = frm.mCodes.IndexOf(psDefault)
