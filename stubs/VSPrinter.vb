@@ -112,13 +112,14 @@ Namespace AxVSPrinter8Lib
 
         Private miColumns As Integer = 1
 
-        ''' <summary>The count of columns the text flows in; they start at the height where it is set.</summary>
+        ''' <summary>The count of columns the text flows in; they start, from the first, at the height where it is set.</summary>
         Public Property Columns As Integer
             Get
                 Return miColumns
             End Get
             Set(ByVal value As Integer)
                 miColumns = value
+                miColumn = 1
                 mdColumnTop = CurrentY
             End Set
         End Property
@@ -262,7 +263,6 @@ Namespace AxVSPrinter8Lib
             Next
             Dim lsHeader As String = psHeader & ""
             If lsHeader = msLastTable Then lsHeader = ""
-            msLastTable = If(psHeader & "" <> "", psHeader & "", psBody & "")
             For Each lsPart As String In New String() {lsHeader, psBody & ""}
                 For Each lsRow As String In Split(lsPart, lcRow)
                     If lsRow = "" Then Continue For
@@ -270,6 +270,7 @@ Namespace AxVSPrinter8Lib
                     CurrentY += LineHeight
                 Next
             Next
+            msLastTable = If(psHeader & "" <> "", psHeader & "", psBody & "")
             CurrentX = ColumnLeft
         End Sub
 
