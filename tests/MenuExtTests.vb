@@ -41,13 +41,14 @@ Public Class MenuExtTests
     End Sub
 
     <Fact>
-    Public Sub Big5JPConvertsAndEarlierFilesAreKept()
-        ' 主 (bytes 3B 4E) is written as テ (U+30C6) by the conversion table beside the program.
-        File.WriteAllText(IO.Path.Combine(App.Path, "JPUnicode.txt"), "主,3B 4E,C630" & vbCrLf)
+    Public Sub Big5JPConvertsByTheShippedTableAndEarlierFilesAreKept()
+        ' 雞 is written 鶏 by JPUnicode.txt, the conversion table shipped beside the program.
+        Exec("update MenuType set TypeName = '雞肉' where TypeNo = 1")
         Assert.True(New MenuExt(goFC, gCntStr, "N", "N").genJSONFile(msDir, ""))
-        Assert.True(New MenuExt(goFC, gCntStr, "Y", "N").genJSONFile(msDir, ""))
-        Assert.Contains("""typename"":""テ餐""", Json("MenuType.php"))
-        Assert.Contains("""typename"":""主餐""", Json("MenuType.php.BAK"))
+        Run(Sub() Assert.True(New MenuExt(goFC, gCntStr, "Y", "N").genJSONFile(msDir, "")))
+        Assert.Empty(Dialogs)
+        Assert.Contains("""typename"":""鶏肉""", Json("MenuType.php"))
+        Assert.Contains("""typename"":""雞肉""", Json("MenuType.php.BAK"))
         Assert.DoesNotContain("TypeNameENG", Json("MenuType.php"))
     End Sub
 
