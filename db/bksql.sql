@@ -17,12 +17,12 @@ CREATE TABLE xxCode (
 );
 
 CREATE TABLE xxAPLog (
-    RNo     serial PRIMARY KEY,
-    ProgID  varchar(40) NOT NULL DEFAULT '',
-    Action  varchar(100) NOT NULL DEFAULT '',
-    Msg     text NOT NULL DEFAULT '',
-    LogDate timestamp NOT NULL DEFAULT now(),
-    UserID  varchar(20) NOT NULL DEFAULT ''
+    RNo      serial PRIMARY KEY,
+    ProgID   varchar(40) NOT NULL DEFAULT '',
+    ActionID varchar(100) NOT NULL DEFAULT '',
+    LogMsg   text NOT NULL DEFAULT '',
+    FileDate timestamp NOT NULL DEFAULT now(),
+    UserID   varchar(20) NOT NULL DEFAULT ''
 );
 
 CREATE TABLE MenuType (
@@ -91,8 +91,8 @@ CREATE TABLE OrderH (
     POSID      varchar(10) NOT NULL DEFAULT '',
     ShiftID    varchar(10) NOT NULL DEFAULT '',
     UserID     varchar(20) NOT NULL DEFAULT '',
-    AreaNo     varchar(10) NOT NULL DEFAULT '',
-    TblNo      varchar(10) NOT NULL DEFAULT '',
+    AreaNo     integer NOT NULL DEFAULT 0,
+    TblNo      integer NOT NULL DEFAULT 0,
     TblName    varchar(40) NOT NULL DEFAULT '',
     TblType    varchar(10) NOT NULL DEFAULT '',
     OrderAmt   numeric NOT NULL DEFAULT 0,
@@ -105,9 +105,13 @@ CREATE TABLE OrderI (
     RNo        serial PRIMARY KEY,
     OPDate     date,
     OrderDate  date,
+    FileDate   timestamp,
+    ListNo     integer NOT NULL DEFAULT 0,
     OrderNo    varchar(20) NOT NULL DEFAULT '',
+    OrderPID   varchar(20) NOT NULL DEFAULT '',
     OrderTime  varchar(20) NOT NULL DEFAULT '',
     CheckNo    varchar(20) NOT NULL DEFAULT '',
+    TblName    varchar(40) NOT NULL DEFAULT '',
     POSID      varchar(10) NOT NULL DEFAULT '',
     ShiftID    varchar(10) NOT NULL DEFAULT '',
     UserID     varchar(20) NOT NULL DEFAULT '',
@@ -133,7 +137,7 @@ CREATE TABLE OCheck (
     RNo        serial PRIMARY KEY,
     OPDate     date,
     CheckNo    varchar(20) NOT NULL DEFAULT '',
-    CheckDate  varchar(20) NOT NULL DEFAULT '',
+    CheckDate  date,
     BillTime   varchar(20) NOT NULL DEFAULT '',
     POSID      varchar(10) NOT NULL DEFAULT '',
     ShiftID    varchar(10) NOT NULL DEFAULT '',
@@ -144,6 +148,7 @@ CREATE TABLE OCheck (
     TblName    varchar(40) NOT NULL DEFAULT '',
     TblType    varchar(10) NOT NULL DEFAULT '',
     CustNo     varchar(20) NOT NULL DEFAULT '',
+    VIPNo      varchar(20) NOT NULL DEFAULT '',
     CustTotal  integer NOT NULL DEFAULT 0,
     OrderAmt   numeric NOT NULL DEFAULT 0,
     Service    numeric NOT NULL DEFAULT 0,
@@ -219,7 +224,9 @@ CREATE TABLE VCardLog (
 CREATE TABLE PO_H (
     RNo      serial PRIMARY KEY,
     OrderNo  varchar(20) NOT NULL DEFAULT '',
+    OrderDate date,
     ShipDate date,
+    PayType  varchar(10) NOT NULL DEFAULT '',
     Status   varchar(10) NOT NULL DEFAULT '',
     Amt      numeric NOT NULL DEFAULT 0,
     PayedAmt numeric NOT NULL DEFAULT 0,

@@ -247,7 +247,7 @@ Public Module bmBase
     ''' <summary>Records a program's action in xxAPLog.</summary>
     Public Sub WriteAPLog(ByVal psProgID As String, ByVal psAction As String, ByVal psMsg As String, Optional ByVal poFC As FitsConnection = Nothing)
         If poFC Is Nothing Then poFC = goFC
-        poFC.Query("insert into xxAPLog (ProgID, Action, Msg, LogDate, UserID) values (@p0, @p1, @p2, @p3, @p4)",
+        poFC.Query("insert into xxAPLog (ProgID, ActionID, LogMsg, FileDate, UserID) values (@p0, @p1, @p2, @p3, @p4)",
                    psProgID, psAction, psMsg, Now, gUserID)
     End Sub
 

@@ -3,7 +3,7 @@ Option Compare Text
 Partial Public Class fmAP301
 
     ''' <summary>
-    ''' The sums of the day's billed checks (BillTime not empty) that psWhere picks, its values
+    ''' The sums of the day's billed checks (BillTime not empty, not voided) that psWhere picks, its values
     ''' being the parameters from @p1 on: CheckAmt, Tax, Service, Discount, DeductAmt, CashAmt,
     ''' PayAmt1-4, OrderAmt, SaleAmt (OrderAmt + Service - Discount, the revenue), CustTotal,
     ''' CheckCnt.
@@ -18,7 +18,7 @@ Partial Public Class fmAP301
                           " coalesce(sum(PayAmt3), 0) as PayAmt3, coalesce(sum(PayAmt4), 0) as PayAmt4," &
                           " coalesce(sum(OrderAmt), 0) as OrderAmt, coalesce(sum(OrderAmt + Service - Discount), 0) as SaleAmt," &
                           " coalesce(sum(CustTotal), 0) as CustTotal, count(*) as CheckCnt" &
-                          " from OCheck c where c.OPDate = @p0 and c.BillTime <> '' and " & psWhere, lvParams.ToArray)
+                          " from OCheck c where c.OPDate = @p0 and c.BillTime <> '' and c.DelMark <> 'X' and " & psWhere, lvParams.ToArray)
     End Function
 
     ''' <summary>
@@ -91,9 +91,10 @@ Partial Public Class fmAP301
     ''' <summary>
     ''' One zone (table type; "" for checks whose table has no type) of the day: tables (checks),
     ''' guests, consumption, complimentary items at menu price, service, price discounts
-    ''' (negative-price lines), discount, net, tax collected, deductions, the rest collected,
+    ''' (negative-price lines), discount, net, tax collected, deductions, the rest collected (the
+    ''' check amount being net + tax - deductions + the rest),
     ''' check amount, cash, pay types 1-4 and others. Merged bills (併桌結帳) are listed in pFG
-    ''' (check, table, amount) and counted in pvMerged.
+    ''' (check, count of its tables in OrderH, amount) below a row 0 of no bill, and counted in pvMerged.
     ''' </summary>
     Private Sub CalcTblType(ByVal pvOPDate As Object, ByVal pvTblType As Object, ByVal pFG As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic,
                             ByRef pvTables As Object, ByRef pvGuests As Object, ByRef pvSaleAmt As Object, ByRef pvFreeAmt As Object,
@@ -121,17 +122,19 @@ Partial Public Class fmAP301
                         " coalesce(sum(case when i.Amt < 0 then -i.Amt else 0 end), 0) as PriceOff" &
                         " from OrderI i join OCheck c on c.CheckNo = i.CheckNo and c.OPDate = i.OPDate" &
                         " left join MenuItem m on m.TypeNo = i.TypeNo and m.ItemNo = i.ItemNo" &
-                        " where c.OPDate = @p0 and c.BillTime <> '' and " & lsZone, lvParams)
+                        " where c.OPDate = @p0 and c.BillTime <> '' and c.DelMark <> 'X' and " & lsZone, lvParams)
         pvFreeAmt = ValFS(rs("FreeAmt"))
         pvPriceOff = ValFS(rs("PriceOff"))
         pvNetAmt = pvSaleAmt + pvSvcAmt - pvPriceOff - pvDiscount
-        pvRestAmt = pvCheckAmt - pvNetAmt - pvTaxAmt
+        pvRestAmt = pvCheckAmt - pvNetAmt - pvTaxAmt + pvDeductAmt
 
         pvMerged = 0
-        rs = goFC.Query("select c.CheckNo, c.TblName, c.CheckAmt from OCheck c where c.OPDate = @p0 and c.BillTime <> ''" &
+        If pFG.Rows = 0 Then pFG.AddItem("")
+        rs = goFC.Query("select c.CheckNo, (select count(distinct h.TblName) from OrderH h where h.CheckNo = c.CheckNo) as Tables, c.CheckAmt" &
+                        " from OCheck c where c.OPDate = @p0 and c.BillTime <> '' and c.DelMark <> 'X'" &
                         " and c.Remark = '併桌結帳' and " & lsZone & " order by c.CheckNo", lvParams)
         Do Until rs.EOF
-            pFG.AddItem(rs("CheckNo") & vbTab & rs("TblName") & vbTab & rs("CheckAmt"))
+            pFG.AddItem(rs("CheckNo") & vbTab & rs("Tables") & vbTab & rs("CheckAmt"))
             pvMerged += 1
             rs.MoveNext()
         Loop
@@ -189,11 +192,11 @@ Partial Public Class fmAP301
 
     ''' <summary>
     ''' Lists in psMsg the billed checks of the report's day (txtDateB) whose amount is not
-    ''' OrderAmt + Service - Discount + Tax, with the difference.
+    ''' OrderAmt + Service - Discount + Tax - DeductAmt, with the difference.
     ''' </summary>
     Private Sub FindBalanceError(ByRef psMsg As Object)
-        Dim rs As FitsRS = goFC.Query("select CheckNo, CheckAmt - (OrderAmt + Service - Discount + Tax) as Diff from OCheck" &
-                                      " where OPDate = @p0 and BillTime <> '' and CheckAmt <> OrderAmt + Service - Discount + Tax" &
+        Dim rs As FitsRS = goFC.Query("select CheckNo, CheckAmt - (OrderAmt + Service - Discount + Tax - DeductAmt) as Diff from OCheck" &
+                                      " where OPDate = @p0 and BillTime <> '' and DelMark <> 'X' and CheckAmt <> OrderAmt + Service - Discount + Tax - DeductAmt" &
                                       " order by CheckNo", CVDate(txtDateB.Text))
         psMsg = ""
         Do Until rs.EOF

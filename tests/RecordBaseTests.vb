@@ -14,11 +14,11 @@ Public Class APLogRecord
     End Sub
 
     Public Overrides Function AddNew(ByRef pCnt As FitsConnection) As Boolean
-        Return Not pCnt.Query("insert into xxAPLog (ProgID, Msg) values (@p0, @p1) returning RNo", Item("ProgID"), Item("Msg")).EOF
+        Return Not pCnt.Query("insert into xxAPLog (ProgID, LogMsg) values (@p0, @p1) returning RNo", Item("ProgID"), Item("LogMsg")).EOF
     End Function
 
     Public Overrides Function Update(ByVal pCnt As FitsConnection) As Boolean
-        Return Not pCnt.Query("update xxAPLog set Msg = @p0 where RNo = @p1 returning RNo", Item("Msg"), RNo).EOF
+        Return Not pCnt.Query("update xxAPLog set LogMsg = @p0 where RNo = @p1 returning RNo", Item("LogMsg"), RNo).EOF
     End Function
 
     Public Overrides Function AddNew(ByRef pCnt As ADODB.Connection) As Boolean
@@ -38,20 +38,20 @@ Public Class RecordBaseTests
     End Sub
 
     Private Function Msgs() As String
-        Dim rs As FitsRS = goFC.Execute("select Msg from xxAPLog order by RNo")
+        Dim rs As FitsRS = goFC.Execute("select LogMsg from xxAPLog order by RNo")
         Dim ls As New List(Of String)
         Do Until rs.EOF
-            ls.Add(rs("Msg"))
+            ls.Add(rs("LogMsg"))
             rs.MoveNext()
         Loop
         Return String.Join(",", ls)
     End Function
 
     Private Function Stored(ByVal psMsg As String) As APLogRecord
-        Dim rs As FitsRS = goFC.Query("select RNo, Msg from xxAPLog where Msg = @p0", psMsg)
+        Dim rs As FitsRS = goFC.Query("select RNo, LogMsg from xxAPLog where LogMsg = @p0", psMsg)
         Dim rec As New APLogRecord
         rec("RNo") = rs("RNo")
-        rec("Msg") = rs("Msg")
+        rec("LogMsg") = rs("LogMsg")
         rec.RecStatus = RecordStatus.Original
         Return rec
     End Function
@@ -61,13 +61,13 @@ Public Class RecordBaseTests
         Dim rec As New APLogRecord
         Assert.True(rec.Save(goFC))
         Assert.Equal("", Msgs())
-        rec("ProgID") = "T" : rec("Msg") = "new"
+        rec("ProgID") = "T" : rec("LogMsg") = "new"
         Assert.Equal(RecordStatus.AddNew, rec.RecStatus)
         Assert.True(rec.Save(goFC))
         Assert.Equal("new", Msgs())
 
         Dim lStored As APLogRecord = Stored("new")
-        lStored("Msg") = "changed"
+        lStored("LogMsg") = "changed"
         Assert.Equal(RecordStatus.Update, lStored.RecStatus)
         Assert.True(lStored.Save(goFC))
         Assert.Equal("changed", Msgs())
@@ -81,9 +81,9 @@ Public Class RecordBaseTests
     <Fact>
     Public Sub DeleteByRNo()
         Dim rec As New APLogRecord
-        rec("Msg") = "a" : rec.Save(goFC)
+        rec("LogMsg") = "a" : rec.Save(goFC)
         rec = New APLogRecord
-        rec("Msg") = "b" : rec.Save(goFC)
+        rec("LogMsg") = "b" : rec.Save(goFC)
         Assert.True(New APLogRecord().Delete(goFC))
         Assert.True(Stored("a").Delete(goFC))
         Assert.Equal("b", Msgs())
@@ -96,23 +96,23 @@ Public Class RecordBaseTests
     Public Sub LoadFGFillsTheNamedColumnsAndTheADODBConstructorFormats()
         Dim rs As New ADODB.Recordset
         rs.Fields.Append("RNo", ADODB.DataTypeEnum.adInteger)
-        rs.Fields.Append("Msg", ADODB.DataTypeEnum.adVarChar)
-        rs.Fields.Append("LogDate", ADODB.DataTypeEnum.adDBTimeStamp)
+        rs.Fields.Append("LogMsg", ADODB.DataTypeEnum.adVarChar)
+        rs.Fields.Append("FileDate", ADODB.DataTypeEnum.adDBTimeStamp)
         rs.Fields.Append("Amt", ADODB.DataTypeEnum.adCurrency)
         rs.AddNew()
         rs.Fields("RNo").Value = 7
-        rs.Fields("Msg").Value = "x"
-        rs.Fields("LogDate").Value = "2026/11/20 13:05:09"
+        rs.Fields("LogMsg").Value = "x"
+        rs.Fields("FileDate").Value = "2026/11/20 13:05:09"
         rs.Fields("Amt").Value = "12.50"
         rs.MoveFirst()
         Dim rec As New APLogRecord(rs)
         Assert.Equal(RecordStatus.Original, rec.RecStatus)
-        Assert.Equal("2026-11-20 13:05:09", rec("logdate"))
+        Assert.Equal("2026-11-20 13:05:09", rec("filedate"))
         Assert.Equal("12.5", rec("Amt"))
 
         Dim fg As New C1FlexGridClassic
         fg.Cols = 3
-        fg.ColumnCollection(0).Name = "Msg"
+        fg.ColumnCollection(0).Name = "LogMsg"
         fg.ColumnCollection(1).Name = "RNo"
         fg.ColumnCollection(2).Name = "None"
         fg.AddItem("old")

@@ -31,10 +31,10 @@ Public Class SendAR01Tests
         Exec("insert into xxParam (ParamName, ParamValue) values ('AR01HostIP', '127.0.0.1'), ('AR01Port', '" & Port & "')")
         Assert.False(Send())
         Assert.Equal("本店己超過保固期了,無法再傳送業績報告", DialogsOf(Of frmMsg)()(0).Texts(0))
-        Dim rs As FitsRS = goFC.Execute("select Msg from xxAPLog order by RNo")
-        Assert.Equal("POS:" & gPOSID & ", AR01Key=", rs("Msg"))
+        Dim rs As FitsRS = goFC.Execute("select LogMsg from xxAPLog order by RNo")
+        Assert.Equal("POS:" & gPOSID & ", AR01Key=", rs("LogMsg"))
         rs.MoveLast()
-        Assert.Equal("本店己超過保固期了,無法再傳送業績報告", rs("Msg"))
+        Assert.Equal("本店己超過保固期了,無法再傳送業績報告", rs("LogMsg"))
     End Sub
 
     <Fact>

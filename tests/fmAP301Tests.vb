@@ -44,13 +44,29 @@ Public Class fmAP301DailyTests
         DailyData.Load()
     End Sub
 
+    ''' <summary>Runs a report with 使用營業總額計算客單價 checked.</summary>
+    Private Function ByRevenuePerGuest(ByVal pButton As Func(Of fmAP301, Button)) As Shown
+        SaveSetting("AP7", "AP301", "chkAvgCustAmtBySales", "Y")
+        Try
+            Return DailyData.Report(pButton)
+        Finally
+            SaveSetting("AP7", "AP301", "chkAvgCustAmtBySales", "N")
+        End Try
+    End Function
+
     <Fact>
     Public Sub A4DailyReport()
-        Dim lLines = DailyData.Report(Function(f) f.cmdPrint).Lines
+        Dim lLines = ByRevenuePerGuest(Function(f) f.cmdPrint).Lines
         Assert.Contains("K1-廚房#1,500#93%#", lLines)
         Assert.Contains("早班#1,654#5#331;", lLines)
         Assert.Contains("0003#80##簽帳+現金30;", lLines)
         Assert.Contains(lLines, Function(l) l.Trim() = "營收淨額:       1,734")
+        ' The take-out check is left out of the revenue per guest: (1,774 - 80) / (6 - 1).
+        Assert.Contains("總客數:6/營收客單價:339", lLines)
+        Assert.Contains("折抵(V001)#-100;", lLines)
+        Assert.Contains(" Order單數: 3", lLines)
+        Assert.Contains("補單#0002 重印;", lLines)
+        Assert.DoesNotContain(lLines, Function(l) l.StartsWith("(檢核誤差"))
         Assert.Empty(DialogsOf(Of frmMsg)())
     End Sub
 
@@ -67,9 +83,13 @@ Public Class fmAP301DailyTests
     Public Sub SlipDailyReport58mm()
         SaveSetting("AP7", "KP", "PrintCheck58mm", "Y")
         Try
-            Dim lShown As Shown = DailyData.Report(Function(f) f.cmdPrintS)
+            Dim lShown As Shown = ByRevenuePerGuest(Function(f) f.cmdPrintS)
             Assert.Contains("早班#1,654#5#331;", lShown.Lines)
-            Assert.Matches("收銀現金 +1筆 +734", lShown.PageText)
+            Assert.Matches("收銀現金 +1筆 +634", lShown.PageText)
+            Assert.Contains("總客數:6/營收客單價:339", lShown.Lines)
+            Assert.Contains("折抵(V001)#-100;", lShown.Lines)
+            Assert.Contains(" 點單數: 3", lShown.Lines)
+            Assert.Contains("補單#0002 重印;", lShown.Lines)
         Finally
             SaveSetting("AP7", "KP", "PrintCheck58mm", "")
         End Try
@@ -81,8 +101,11 @@ Public Class fmAP301DailyTests
         Try
             Dim lsText As String = DailyData.Report(Function(f) f.cmdPrint).PageText
             Assert.Contains("營業彙整總表", lsText)
-            Assert.Matches("內用 +2 +1,654", lsText)
+            Assert.Matches("內用 +2 +1,554", lsText)
             Assert.Contains("有效金額 1,734", lsText)
+            ' Checks of areas below 81, so not the take-out check (area 90): 1,580 / 2.
+            Assert.Matches("總點單數 +2", lsText)
+            Assert.Matches("每單平均消費額 +790", lsText)
             Assert.Contains("作廢金額 100", lsText)
         Finally
             gvCustApp = ""
@@ -108,9 +131,13 @@ Public Class fmAP301OtherReportTests
     <Fact>
     Public Sub BillDetail()
         Dim lLines = DailyData.Report(Function(f) f.cmdPrintD1).Lines
-        ' Each shift's checks, then its subtotal; the last shift's line is the day's total.
+        ' Each shift's checks, each with its member and its items in order, then its subtotal;
+        ' the last shift's line is the day's total.
         Assert.Contains("2026/11/20|1|0002|900|90|40|0|0|950|0|950|0|0|0|0|A2|AB00000002;", lLines)
-        Assert.Contains("2026/11/20|1|小計|1540|154|40|0|0|1654|704|950|0|0|0|0||;", lLines)
+        Dim li As Integer = lLines.IndexOf("2026/11/20|1|0001|640|64|0|0|0|604|604|0|0|0|0|0|A1|AB00000001;")
+        Assert.Equal({"會員編號:V001/王小明;", "2026/11/20|1||1|牛排|2|300|600||||||||||;", "2026/11/20|1||2|紅茶|1|40|40||||||||||;"},
+                     lLines.Skip(li + 1).Take(3))
+        Assert.Contains("2026/11/20|1|小計|1540|154|40|0|0|1554|604|950|0|0|0|0||;", lLines)
         Assert.Contains("2026/11/20|2|合計|80|0|0|0|0|80|30|0|50|0|0|0||;", lLines)
         DailyData.Report(Function(f) f.cmdPrintD1, "")
         Assert.Equal("請指定帳務日期", DialogsOf(Of frmMsg)()(0).Texts(0))
@@ -119,10 +146,21 @@ Public Class fmAP301OtherReportTests
 
     <Fact>
     Public Sub ZoneReport()
+        ' A voided check of 內用; 0001 and 0002 each billed the orders of two tables; a band's tea on the house.
+        Exec("insert into OCheck (OPDate, CheckNo, CheckDate, BillTime, POSID, ShiftID, TblNo, TblName, CustTotal, OrderAmt, CheckAmt, CashAmt, DelMark)" &
+             " values ('2026-11-20', '0004', '2026/11/20', '20:00:00', '01', '2', '1', 'A1', 2, 480, 480, 480, 'X')",
+             "update OCheck set Remark = '併桌結帳' where CheckNo in ('0001', '0002')",
+             "insert into TblInfo (AreaNo, TblNo, TblName, TblType, TblSeat) values ('A', '3', 'A3', '內用', 4), ('A', '4', 'A4', '內用', 4)",
+             "insert into OrderH (OPDate, CheckNo, OrderNo, BillTime, AreaNo, TblNo, TblName) values" &
+             " ('2026-11-20', '0001', '4', '12:10:00', 1, 3, 'A3'), ('2026-11-20', '0002', '5', '13:30:00', 1, 4, 'A4')",
+             "insert into OrderI (OPDate, CheckNo, RefCheckNo, OrderPID, ItemName, Price, Qty, Amt) values ('2026-11-20', '0002', '0002', '樂團A', '紅茶', 40, 2, 0)")
         Dim lLines = DailyData.Report(Function(f) f.cmdPrint_M).Lines
-        Assert.Contains("內用|2|5|1,540|0|154|0|40|1,654|0|0|0|1,654|704|950|0|0|0;", lLines)
+        ' Check amount = net + tax - deductions + the rest: 1,654 - 100 + 0.
+        Assert.Contains("內用|2|5|1,540|0|154|0|40|1,654|0|100|0|1,554|604|950|0|0|0;", lLines)
         Assert.Contains("外帶|1|1|80|0|0|0|0|80|0|0|0|80|30|0|50|0|0;", lLines)
-        Assert.Contains("合計|3|6|1,620|0|154|0|40|1,734|0|0|0|1,734|734|950|50|0|0;", lLines)
+        Assert.Contains("合計|3|6|1,620|0|154|0|40|1,734|0|100|0|1,634|634|950|50|0|0;", lLines)
+        Assert.Contains("0001(604) 0002(950) ", lLines)
+        Assert.Contains(FixLenLeft("樂團招待: 80", 32), lLines)
         Assert.Contains("作廢張數: 1 金額:100", lLines)
     End Sub
 
