@@ -3,10 +3,10 @@ Option Compare Text
 Partial Public Class fmAP301
 
     ''' <summary>
-    ''' The sums of the day's billed checks (BillTime not empty, not voided) that psWhere picks, its values
-    ''' being the parameters from @p1 on: CheckAmt, Tax, Service, Discount, DeductAmt, CashAmt,
-    ''' PayAmt1-4, OrderAmt, SaleAmt (OrderAmt + Service - Discount, the revenue), CustTotal,
-    ''' CheckCnt.
+    ''' The sums of the day's billed checks (BillTime not empty, not voided) that psWhere picks,
+    ''' its values being the parameters from @p1 on: CheckAmt, Tax, Service, Discount, DeductAmt,
+    ''' CashAmt, PayAmt1-4, OrderAmt, SaleAmt (OrderAmt + Service - Discount, the revenue),
+    ''' CustTotal, CheckCnt.
     ''' </summary>
     Private Function SumChecks(ByVal pvOPDate As Object, ByVal psWhere As String, ParamArray pvParams() As Object) As FitsRS
         Dim lvParams As New List(Of Object) From {CVDate(pvOPDate)}
@@ -92,9 +92,9 @@ Partial Public Class fmAP301
     ''' One zone (table type; "" for checks whose table has no type) of the day: tables (checks),
     ''' guests, consumption, complimentary items at menu price, service, price discounts
     ''' (negative-price lines), discount, net, tax collected, deductions, the rest collected (the
-    ''' check amount being net + tax - deductions + the rest),
-    ''' check amount, cash, pay types 1-4 and others. Merged bills (併桌結帳) are listed in pFG
-    ''' (check, count of its tables in OrderH, amount) below a row 0 of no bill, and counted in pvMerged.
+    ''' check amount being net + tax - deductions + the rest), check amount, cash, pay types 1-4
+    ''' and others. Merged bills (併桌結帳) are listed in pFG (check, count of its tables in
+    ''' OrderH, amount) below a row 0 of no bill, and counted in pvMerged.
     ''' </summary>
     Private Sub CalcTblType(ByVal pvOPDate As Object, ByVal pvTblType As Object, ByVal pFG As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic,
                             ByRef pvTables As Object, ByRef pvGuests As Object, ByRef pvSaleAmt As Object, ByRef pvFreeAmt As Object,

@@ -1,7 +1,7 @@
 ''' <summary>
-''' One day of sales (2026/11/20) for the daily reports: three checks (and two of the cash machine), their orders,
-''' invoices and a stored-value card; check 0001 is paid 604 in cash after a member's deduction of 100, 0003 is take-out (area 90),
-''' the day has a log row and the param DRPrintTblType is Y.
+''' One day of sales (2026/11/20) for the daily reports: three checks (and two of the cash machine), their
+''' orders, invoices and a stored-value card. Check 0001 is paid 604 in cash after a member's deduction of
+''' 100, 0003 is take-out (area 90); the day has a log row and the param DRPrintTblType is Y.
 ''' </summary>
 Public Module DailyData
     Public Const Day As String = "2026/11/20"
