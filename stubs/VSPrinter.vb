@@ -6,19 +6,20 @@ Imports System.IO
 Imports System.Text
 
 Namespace VSPrinter8Lib
+    ' The reports also set TextAlign by number: 0 and 6 for the left, 7 centred, 8 at the right.
     Public Enum TextAlignSettings
         taLeftTop = 0
-        taLeftMiddle = 1
-        taLeftBottom = 2
-        taCenterTop = 3
-        taCenterMiddle = 4
-        taCenterBottom = 5
-        taRightTop = 6
-        taRightMiddle = 7
-        taRightBottom = 8
+        taCenterTop = 1
+        taRightTop = 2
+        taLeftBottom = 3
+        taCenterBottom = 4
+        taRightBottom = 5
+        taLeftMiddle = 6
+        taCenterMiddle = 7
+        taRightMiddle = 8
         taJustTop = 9
-        taJustMiddle = 10
-        taJustBottom = 11
+        taJustBottom = 10
+        taJustMiddle = 11
         taLeftBaseline = 12
         taRightBaseline = 13
         taCenterBaseline = 14
@@ -178,6 +179,17 @@ Namespace AxVSPrinter8Lib
             End Get
         End Property
 
+        ''' <summary>Where across its room a text or table stands: 0 at the left, 0.5 centred, 1 at the right.</summary>
+        Private Shared Function AlignShare(ByVal pAlign As VSPrinter8Lib.TextAlignSettings) As Double
+            Select Case pAlign
+                Case VSPrinter8Lib.TextAlignSettings.taCenterTop, VSPrinter8Lib.TextAlignSettings.taCenterMiddle, VSPrinter8Lib.TextAlignSettings.taCenterBottom, VSPrinter8Lib.TextAlignSettings.taCenterBaseline
+                    Return 0.5
+                Case VSPrinter8Lib.TextAlignSettings.taRightTop, VSPrinter8Lib.TextAlignSettings.taRightMiddle, VSPrinter8Lib.TextAlignSettings.taRightBottom, VSPrinter8Lib.TextAlignSettings.taRightBaseline
+                    Return 1
+            End Select
+            Return 0
+        End Function
+
         ''' <summary>Puts the item at CurrentY; when it does not fit, in the next column or on a new page.</summary>
         Private Function Place(ByVal pItem As VspItem, ByVal pdHeight As Double) As VspItem
             If mPages.Count = 0 Then StartDoc()
@@ -240,8 +252,9 @@ Namespace AxVSPrinter8Lib
         ''' <summary>
         ''' Prints a table: psFormat gives each column's alignment (&lt; &gt; ^) and width, the
         ''' header's and body's rows end with TableSep's second character, their cells are split by
-        ''' its first. A header that heads the table just before on the page (or was its body) is
-        ''' not printed again, so rows added one call each read as one table.
+        ''' its first. It stands in its column by TextAlign: at the left, centred or at the right.
+        ''' A header that heads the table just before on the page (or was its body) is not printed
+        ''' again, so rows added one call each read as one table.
         ''' </summary>
         Public Sub AddTable(ByVal psFormat As String, ByVal psHeader As String, ByVal psBody As String, Optional ByVal pHdrColor As Object = Nothing, Optional ByVal pBodyColor As Object = Nothing, Optional ByVal pAutoFit As Object = Nothing)
             Dim lcCol As String = Strings.Left(TableSep & "|", 1)
@@ -249,6 +262,7 @@ Namespace AxVSPrinter8Lib
             Dim laFmt() As String = Split(psFormat.TrimEnd(lcRow.Chars(0)), lcCol)
             Dim ldWidths(laFmt.Length - 1) As Double
             Dim lsAligns(laFmt.Length - 1) As String
+            Dim ldTableWidth As Double = 0
             For j As Integer = 0 To laFmt.Length - 1
                 Dim lsDigits As String = ""
                 lsAligns(j) = "<"
@@ -260,13 +274,15 @@ Namespace AxVSPrinter8Lib
                     End If
                 Next
                 ldWidths(j) = IIf(lsDigits = "", 1000, Val(lsDigits))
+                ldTableWidth += ldWidths(j)
             Next
+            Dim ldOffset As Double = (ColumnWidth - ldTableWidth) * AlignShare(TextAlign)
             Dim lsHeader As String = psHeader & ""
             If lsHeader = msLastTable Then lsHeader = ""
             For Each lsPart As String In New String() {lsHeader, psBody & ""}
                 For Each lsRow As String In Split(lsPart, lcRow)
                     If lsRow = "" Then Continue For
-                    Place(New VspItem With {.X = ColumnLeft, .Cells = Split(lsRow, lcCol), .Widths = ldWidths, .Aligns = lsAligns}, LineHeight)
+                    Place(New VspItem With {.X = ColumnLeft + ldOffset, .Cells = Split(lsRow, lcCol), .Widths = ldWidths, .Aligns = lsAligns}, LineHeight)
                     CurrentY += LineHeight
                 Next
             Next
@@ -328,13 +344,7 @@ Namespace AxVSPrinter8Lib
                 End If
                 Using lFont As New Font(FontName, CSng(Math.Max(1, lItem.FontSize * ldScale * 15 * 0.75)), If(lItem.Bold, FontStyle.Bold, FontStyle.Regular))
                     If lItem.Cells Is Nothing Then
-                        Dim lsf As New StringFormat
-                        Select Case lItem.Align
-                            Case VSPrinter8Lib.TextAlignSettings.taCenterTop To VSPrinter8Lib.TextAlignSettings.taCenterBottom, VSPrinter8Lib.TextAlignSettings.taCenterBaseline
-                                lsf.Alignment = StringAlignment.Center
-                            Case VSPrinter8Lib.TextAlignSettings.taRightTop To VSPrinter8Lib.TextAlignSettings.taRightBottom, VSPrinter8Lib.TextAlignSettings.taRightBaseline
-                                lsf.Alignment = StringAlignment.Far
-                        End Select
+                        Dim lsf As New StringFormat With {.Alignment = CType(AlignShare(lItem.Align) * 2, StringAlignment)}
                         g.DrawString(lItem.Text, lFont, Brushes.Black, New RectangleF(P(lItem.X), P(lItem.Y), P(lItem.X2) - P(lItem.X), 1000), lsf)
                     Else
                         Dim ldX As Double = lItem.X
