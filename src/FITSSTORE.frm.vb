@@ -32,7 +32,7 @@ Partial Public Class fmAP301
         Dim lnCustCount As Integer
         Dim lnCheckCTTL As Decimal
         Dim lnCheckCNT As Integer, lnSTCntAll As Integer, lnCustTotal As Integer
-        Dim llCheckATTL As Decimal, lnSTAmt As Decimal
+        Dim llCheckATTL As Decimal, lnSTAmt As Decimal, lnCheckQTTL As Decimal
         Dim llCheckDisc As Integer
         Dim llCANCEL01 As Decimal, lnCANCELQTY01 As Decimal, lnTotAMT As Decimal, lnCARDAMT As Decimal
         Dim llATotalAmt As Decimal, llSumAmt1 As Decimal, llDAmt As Decimal, llDQty As Decimal
@@ -135,7 +135,7 @@ Partial Public Class fmAP301
 
             llATotalAmt = 0 : llCANCEL01 = 0 : lnSTAmt = 0 : lnTotAMT = 0 : llCheckATTL = 0
             llSumAmt1 = 0 : lnCheckCTTL = 0 : llQTotal = 0 : lnCANCELQTY01 = 0
-            llCheckDisc = 0 : llCheckCount = 0 : llCheckTotal = 0 : lnCARDAMT = 0
+            llCheckDisc = 0 : llCheckCount = 0 : llCheckTotal = 0 : lnCARDAMT = 0 : lnCheckQTTL = 0
 
             '抓出"作廢單"帳單資料
             goFC.SQL = "Select * from ocheck where delmark = 'X' and opdate = " & goFC.QuotDate(psOPDate)
@@ -200,14 +200,15 @@ Partial Public Class fmAP301
             End If
 
             ' Negative-price lines with an empty refkptype are the 抵扣 figure, flipped to
-            ' positive.
-            goFC.SQL = "select sum(amt) as sumAmt from orderI " & _
+            ' positive, with their quantity.
+            goFC.SQL = "select sum(amt) as sumAmt, sum(qty) as sumQty from orderI " & _
                         "where price < 0 " & _
                         "and refkptype = '' " & _
                         "and opdate = " & goFC.QuotDate(psOPDate)
             lrs = goFC.Execute("", 0)
             If Not lrs.EOF Then
                 llCheckATTL = ValFS(lrs("SumAmt") & "") * -1
+                lnCheckQTTL = ValFS(lrs("sumQty") & "")
             End If
 
             lnPayAmt1 = 0 : lnPayAmt2 = 0 : lnPayAmt3 = 0 : lnPayAmt4 = 0 : lnCASH = 0
@@ -730,9 +731,9 @@ Partial Public Class fmAP301
                 lrs.MoveNext()
 
                 ' Five deduction names are listed, and the sixth slot becomes 其它 when more
-                ' remain.
+                ' remain: the deduction totals less those listed.
                 If lnCounter = 5 And lrs.EOF = False Then
-                    lsText = "其它#" & (lnCANCELQTY01 - llQty) & "#" & FormatFS(llCANCEL01 - llAmt, "#,##0") & ";"
+                    lsText = "其它#" & (lnCheckQTTL - llQty) & "#" & FormatFS(llCheckATTL - llAmt, "#,##0") & ";"
                     .AddTable(lsFormat, "", lsText, Nothing, Nothing, True)
                     lnCounter += 1
                     Exit While
@@ -941,8 +942,7 @@ Partial Public Class fmAP301
             lrs = goFC.Execute("", 0)
             ' The discount lines (pricetype 'D') are removed from the cancel totals here so
             ' that the 其它 row below matches this list, which leaves them out. This must stay
-            ' after the deduction table at 668 and the formula at 310, which need the full
-            ' values.
+            ' after the formula at 310, which needs the full values.
             lnCANCELQTY01 = lnCANCELQTY01 - llDQty
             llCANCEL01 = llCANCEL01 - llDAmt
             While Not lrs.EOF
@@ -1090,6 +1090,7 @@ ExitHandle:
         ' ErrorHandle.
         On Error Resume Next
         Me.Cursor = Cursors.Default
+        prt.Dispose()
         Exit Sub
 ErrorHandle:
         ErrorProc("fmAP301_PrintDailyRptByLANRAREL")

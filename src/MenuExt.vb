@@ -237,7 +237,7 @@ L0:
         Return lbOK
 L1:
         ErrorSave("MenuType2JSON", "")
-        Resume Next
+        Resume L0
     End Function
     Public Function MenuNote2JSON( _
                 ByRef pRST As FitsRS, _
@@ -304,7 +304,7 @@ L0:
         Return lbOK
 L1:
         ErrorSave("MenuNote2JSON", "")
-        Resume Next
+        Resume L0
     End Function
 
     Public Function MenuItem2JSON( _
@@ -408,7 +408,7 @@ L1:
         Return lbOK
 L2:
         ErrorSave("MenuItem2JSON", "")
-        Resume Next
+        Resume L1
     End Function
 
     Public Function ID_USER_2JSON( _
@@ -452,14 +452,8 @@ L2:
                     lsWrite &= ","
                 End If
                 lsVal = Trim(pRST(i))
-                Select Case UCase(pRST.FieldName(i))
-                    Case "USERPWD"
-                        If lsVal.Length >= 4 Then
-                            lsVal = DecryptPWD(lsVal)
-                        Else
-                            lsVal = lsVal
-                        End If
-                End Select
+                ' UserPwd goes out as the database keeps it: the exported file can be served, so
+                ' no password is decrypted into it.
                 lsWrite &= FitsDB.QuotJSON(pRST.FieldName(i)) & ":" & FitsDB.QuotJSON(lsVal)
             Next i
             liRec += 1
@@ -477,7 +471,7 @@ L0:
         Return lbOK
 L1:
         ErrorSave("ID_USER_2JSON", "")
-        Resume Next
+        Resume L0
     End Function 'ID_USER_2JSON
 
     Public Function genJSONFile( _
@@ -554,7 +548,7 @@ L0:
         Return lbOK
 L1:
         ErrorSave("genJSONFile", "")
-        Resume Next
+        Resume L0
     End Function 'genJSONFile
 
 End Class

@@ -62,6 +62,7 @@ Public MustInherit Class RecordBase
             ByRef pRS As ADODB.Recordset _
         )
         mDict = New Dictionary(Of String, String)
+        mStatus = RecordStatus.Empty
 
         If pRS.EOF Then Exit Sub
 
@@ -182,7 +183,7 @@ Public MustInherit Class RecordBase
 
     ReadOnly Property FileDate() As String
         Get
-            Return Item("CorpBNo")
+            Return Item("FileDate")
         End Get
     End Property
 

@@ -182,18 +182,6 @@ Public Module bmBase
         Return sb.ToString
     End Function
 
-    ''' <summary>Reads a password stored as HexDump writes it back into text; any other value is left as it is.</summary>
-    Public Function DecryptPWD(ByVal psPwd As String) As String
-        Dim la() As String = Trim(psPwd & "").Split(" "c)
-        If la.Length < 2 OrElse la.Length Mod 2 <> 0 Then Return psPwd
-        Dim lb(la.Length - 1) As Byte
-        For i As Integer = 0 To la.Length - 1
-            If Not System.Text.RegularExpressions.Regex.IsMatch(la(i), "^[0-9A-Fa-f]{2}$") Then Return psPwd
-            lb(i) = Convert.ToByte(la(i), 16)
-        Next
-        Return Encoding.Unicode.GetString(lb)
-    End Function
-
     ''' <summary>Saves a checkbox's state ("Y"/"N") under AP7, in the section psSection or the form's name without "fm".</summary>
     Public Sub SetChkSetting(ByVal sender As Object, ByVal psSection As String)
         Dim chk As CheckBox = TryCast(sender, CheckBox)

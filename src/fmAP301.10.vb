@@ -353,6 +353,7 @@ NextCheck:
                 bmADODB.vSQL = bmADODB.vSQL & " From OCHECK"
                 bmADODB.vSQL = bmADODB.vSQL & " Where OPDate = " & goFC.QuotDate(lvOPDate)
                 bmADODB.vSQL = bmADODB.vSQL & "   AND BillTime <> ''"
+                bmADODB.vSQL = bmADODB.vSQL & "   AND DelMark <> 'X'"
                 bmADODB.vSQL = bmADODB.vSQL & "   and PayType <> ''"
                 bmADODB.vSQL = bmADODB.vSQL & "   and PayType <> '1'"
                 bmADODB.vSQL = bmADODB.vSQL & "   and PayType <> '2'"
@@ -371,7 +372,7 @@ NextCheck:
                         lcPayType = lcPayDscp & ""
                     End If
                     lvCCnt = oRS("PayAmt") & ""
-                    lctmpStr = lcPayDscp & "#" & oRS("CountPayType") & _T("筆") & "#" & FormatFS(lvCCnt, gAmtFmt)
+                    lctmpStr = lcPayType & "#" & oRS("CountPayType") & _T("筆") & "#" & FormatFS(lvCCnt, gAmtFmt)
                     .AddTable(lcFormat, "", lctmpStr & ";")
                     moPrintForm.AddFGLine(lctmpStr)
 

@@ -1005,9 +1005,11 @@ EXIT_NILIST2:
                 If SumOrderAmt3 > 0 Then
                     .FontSize = 10 : .FontBold = True
                     .CurrentY = .CurrentY + 100
-                    .Paragraph = _T("   預收代收: ") & FormatFS(SumOrderAmt3, gAmtFmt)
+                    OrderAmt3 = _T("   預收代收: ") & FormatFS(SumOrderAmt3, gAmtFmt)
+                    .Paragraph = OrderAmt3
                     .Paragraph = ""
                     .CurrentY = .CurrentY - 250  '空兩行
+                    moPrintForm.AddFGLine(OrderAmt3)
                     moPrintForm.AddFGLine("")
                     mvAR01SendBuf = mvAR01SendBuf & OrderAmt3 & vbCrLf
                 End If

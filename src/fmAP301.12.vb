@@ -7,6 +7,8 @@ Partial Public Class fmAP301
     Sub PrintDailyRpt58mm(ByVal pvOPDate As String, Optional ByVal pbSilent As Boolean = False)
         On Error GoTo EH
         Dim lvMsg As String = ""
+        ' A silent run checks chkTotalOnly for its own build; its state is put back at ExitProc.
+        Dim lbTotalOnly As Boolean = chkTotalOnly.Checked
         Dim s58mmLine As String
         Dim sFGLine As String
         Dim sLine As String          ' 此為FlexGrid的欄位
@@ -98,8 +100,7 @@ Partial Public Class fmAP301
 
             ' Print FlexGrid Table    =====
             If pbSilent Then
-                ' Silent builds list no individual bills. The checkbox stays checked after this
-                ' call returns.
+                ' Silent builds list no individual bills; ExitProc puts the checkbox back.
                 chkTotalOnly.Checked = True
             End If
             .CurrentY = .CurrentY + 200
@@ -310,6 +311,7 @@ Partial Public Class fmAP301
 ExitProc:
         On Error Resume Next
         Me.Cursor = Cursors.Default
+        chkTotalOnly.Checked = lbTotalOnly
         Exit Sub
 ' After an error, EndDoc and the output step are skipped. Silent runs report through ErrorSave
 ' instead of ErrorProc.

@@ -39,6 +39,8 @@ Partial Public Class fmAP301
         Dim vDisAmt, vOrderTotal As Decimal
         Dim vCheckInAmt, vOtherAmt, vSvcAmt As Decimal
         Dim vBankAmt, vTaxTotal As Decimal
+        ' A silent run checks chkTotalOnly for its own build; its state is put back at L1.
+        Dim lbTotalOnly As Boolean = chkTotalOnly.Checked
 
         vOrderTotal = 0
         vSvcAmt = 0
@@ -166,8 +168,7 @@ Partial Public Class fmAP301
                 DailyProdSum(vOPDate, gStoreID)
             End If
             DailySummary(vOPDate, gStoreID)
-            ' This sets the checkbox and nothing clears it, so later interactive runs on this form
-            ' also print totals only.
+            ' Silent runs print totals only; L1 puts the checkbox back.
             If pbSilent Then
                 chkTotalOnly.Checked = True
             End If
@@ -510,6 +511,7 @@ L1:
         ' handler.
         On Error Resume Next
         Me.Cursor = Cursors.Default
+        chkTotalOnly.Checked = lbTotalOnly
 
         Exit Sub
 L2:

@@ -461,6 +461,7 @@ NextX0:
                 vSQL = vSQL & " From OCHECK"
                 vSQL = vSQL & " Where OPDate = " & FitsDB.goFC.QuotDate(OPDate)
                 vSQL = vSQL & "   AND BillTime <> ''"
+                vSQL = vSQL & "   AND DelMark <> 'X'"
                 vSQL = vSQL & "   and PayType <> ''"
                 vSQL = vSQL & "   and PayType <> '1'"
                 vSQL = vSQL & "   and PayType <> '2'"
@@ -481,7 +482,7 @@ NextX0:
 
                     PayAmt = rs("PayAmt") & ""
 
-                    vLine = MyMark & "#" & rs("CountPayType") & _T("筆", "") & "#" & FormatFS(PayAmt, gAmtFmt)
+                    vLine = PayType & "#" & rs("CountPayType") & _T("筆", "") & "#" & FormatFS(PayAmt, gAmtFmt)
                     .AddTable(FormatStr, "", vLine & ";")
                     moPrintForm.AddFGLine(vLine)
 

@@ -96,8 +96,8 @@ Partial Public Class fmAP301
         If SockConnect(tcpClient, tmpHostIP, tmpPort, tmpConnMsg, 5) = False Then
             tmpBuf = _T("連線錯誤", "") & ":" & tmpConnMsg
             frmMsg.ShowMsg(tmpBuf, "", False)
-            ' Returns False without reaching ExitHandler, since no stream was opened.
-            Exit Function
+            ' Returns False; ExitHandler closes the client, and skips the stream never opened.
+            GoTo ExitHandler
         End If
         networkStream = tcpClient.GetStream
         '=============================================================

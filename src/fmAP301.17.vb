@@ -40,8 +40,8 @@ Partial Public Class fmAP301
     End Sub
 
     Private Sub lblHead_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblHead.Click
-        vSQL = vSQL & "    And (ItemName Like " & QuotStr(_T("簽帳回款", ""), False) & "%"
-        vSQL = vSQL & "     or  ItemName Like " & QuotStr(_T("訂金預收", ""), False) & "% & )"
+        vSQL = "    And (ItemName Like " & QuotStr(_T("簽帳回款", "") & "%", False)
+        vSQL = vSQL & "     or  ItemName Like " & QuotStr(_T("訂金預收", "") & "%", False) & " )"
         frmMsg.ShowMsg(vSQL, "", False)
     End Sub
 

@@ -41,6 +41,7 @@ Partial Public Class fmAP301
         Dim sVipNo As String
         Dim decInvAmt As Decimal
         Dim sInvNoAll As String, sTableNames As String
+        Dim decDayTotal(11) As Decimal, saCell() As String
 
         sFDate = txtDateB.Text
 
@@ -138,6 +139,9 @@ Partial Public Class fmAP301
                             ' Every printed row is also passed to AddFGLine, in the same order as
                             ' it goes to the page.
                             fmBlank.AddFGLine(vLine)
+                            ' The subtotal's twelve amounts (cells 4 to 15) add up to the day's total.
+                            saCell = Split(vLine, "|")
+                            For i As Integer = 0 To 11 : decDayTotal(i) += bmBase.ValFS(saCell(i + 3)) : Next
                             '每一班列印 小計資訊
                             decTotalOrderAmt = 0
                             decTotalService = 0
@@ -338,12 +342,11 @@ Partial Public Class fmAP301
                         sOrderNo = CStr(dbAdapter2.Item("ListNo") & "")        '順序號
                         sOrderTime = CStr(dbAdapter2.Item("OrderTime") & "")   '下單時間
                         sItemName = CStr(dbAdapter2.Item("ItemName") & "")     '品項名稱
-                        ' A NULL Qty, Price or Amt becomes "". Converting "" to Decimal raises an
-                        ' error, which the handler reports before resuming at the next statement.
-                        decQty = dbAdapter2.Item("Qty") & ""                   '數量
+                        ' A NULL Qty, Price or Amt reads as 0.
+                        decQty = bmBase.ValFS(dbAdapter2.Item("Qty") & "")     '數量
                         decTotalQty = decTotalQty + bmBase.ValFS(decQty)
-                        decPrice = dbAdapter2.Item("Price") & ""               '單價
-                        decAmt = dbAdapter2.Item("Amt") & ""                   '金額
+                        decPrice = bmBase.ValFS(dbAdapter2.Item("Price") & "") '單價
+                        decAmt = bmBase.ValFS(dbAdapter2.Item("Amt") & "")     '金額
                         vLine = ""
                         vLine = vLine & sFDate & "|"
                         vLine = vLine & sShiftID & "|"
@@ -369,10 +372,11 @@ Partial Public Class fmAP301
                 'Show summary
                 vLine = ""
                 vLine = vLine & sFDate & "|"
-                ' sShiftID still holds the last shift read, or "" if no checks matched. With no
-                ' checks, this row is the only output, and every amount is zero.
+                ' sShiftID still holds the last shift read, or "" if no checks matched. The last
+                ' shift's subtotal comes first, then the day's total; with no checks, both are
+                ' zero.
                 vLine = vLine & sShiftID & "|"
-                vLine = vLine & bmBase._T("合計|", "")
+                vLine = vLine & bmBase._T("小計|", "")
                 vLine = vLine & CStr(decTotalOrderAmt) & "|"
                 vLine = vLine & CStr(decTotalService) & "|"
                 vLine = vLine & CStr(decTotalDiscount) & "|"
@@ -387,8 +391,13 @@ Partial Public Class fmAP301
                 vLine = vLine & CStr(decSaveSP) & "|"
                 vLine = vLine & "" & "|"
                 vLine = vLine & "" & ";"
-                ' The grand total row is boxed to set it apart from the shift subtotals.
+                ' The last subtotal and the grand total rows are boxed to set them apart.
                 .TableBorder = VSPrinter8Lib.TableBorderSettings.tbBoxRows
+                .AddTable(sGFormat, sBrief, vLine, "", "", True)
+                fmBlank.AddFGLine(vLine)
+                saCell = Split(vLine, "|")
+                For i As Integer = 0 To 11 : decDayTotal(i) += bmBase.ValFS(saCell(i + 3)) : Next
+                vLine = sFDate & "||" & bmBase._T("合計|", "") & String.Join("|", decDayTotal) & "||;"
                 .AddTable(sGFormat, sBrief, vLine, "", "", True)
                 fmBlank.AddFGLine(vLine)
 

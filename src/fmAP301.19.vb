@@ -563,6 +563,7 @@ ExitHere:
 		On Error Resume Next '開啟錯誤處理程序
 		Me.Enabled = True
 		Me.Cursor = Cursors.Default '設定成原設定滑鼠指標
+		frmP.Dispose()
 		Exit Sub
 ErrorHandler:
 		ErrorProc("fmBK0301_cmdPrint_M_Click")

@@ -53,12 +53,14 @@ Partial Public Class fmAP301
             vSQL += "  Group By  i.TypeNo,  i.ItemName, i.PriceCap, i.Price "
             vSQL += "  Order By  i.TypeNo,  i.ItemName, i.PriceCap, i.Price "
 
-            ' This second query replaces the one built above. Grouping by m.ItemNo keeps
-            ' same-named menu items with different item numbers on separate rows, and the left
-            ' join keeps order lines that have no menu match.
+            ' This second query replaces the one built above. Rows follow the menu's item
+            ' number; menu items sharing a type and a name join once, by their lowest number,
+            ' so no order line counts twice. The left join keeps order lines that have no menu
+            ' match.
             vSQL = "" ' 避開上面，直接選用下面  i.TypeNo,
             vSQL += "Select  i.TypeNo, i.ItemName, i.PriceCap, i.Price, Sum(Qty) as SumQty, Sum(Amt) as SumAmt"
-            vSQL += "  from orderi i left join menuitem m on ( i.typeno = m.typeno and i.itemname = m.itemname )"
+            vSQL += "  from orderi i left join (select typeno, itemname, min(itemno) as itemno from menuitem group by typeno, itemname) m"
+            vSQL += "    on ( i.typeno = m.typeno and i.itemname = m.itemname )"
             vSQL += " Where i.OPDate = " & goFC.QuotDate(lvOPDate)
             ' Rows with a negative price are left out of this summary.
             vSQL += "    AND i.Price >= 0 "  '招待不算 2009.02.25
@@ -100,6 +102,7 @@ Partial Public Class fmAP301
 
                 lvItmCode = loRs("ItemName") & ""
                 lvTypeNo = bmBase.ValFS(loRs("TypeNo") & "")
+                lvTypeNo0 = lvTypeNo
                 lvPriceCap = loRs("PriceCap") & ""
                 lvPrice = bmBase.ValFS(loRs("Price") & "")
                 lvQty = bmBase.ValFS(loRs("SumQty") & "")
@@ -118,9 +121,10 @@ Partial Public Class fmAP301
                 vSQL += "    AND i.ItemName = " & bmBase.QuotStr(lvItmCode, False)
                 vSQL += "    AND i.typeno = " & lvTypeNo
                 vSQL += "    AND i.pricecap = " & bmBase.QuotStr(lvPriceCap, False)
-                ' A complimentary portion is a line with a positive price but zero amount. This
-                ' lookup does not filter on price, so it sums every price row of the item.
+                ' A complimentary portion is a line with a positive price but zero amount, at
+                ' this row's price.
                 vSQL += "   AND ( i.Price > 0 AND i.Amt = 0 ) "
+                vSQL += "    AND i.Price = " & lvPrice
                 vSQL += "    AND i.refCheckNo <> '' "
                 vSQL += "    AND i.Qty <> 0 "
 
@@ -178,8 +182,8 @@ Partial Public Class fmAP301
                 loRs.MoveNext()
 
                 ' lvTypeNo is overwritten with the next row's type, so the check below compares it
-                ' with the type kept from the previous pass. At EOF it keeps the current type, so
-                ' only the EOF test closes the last category.
+                ' with this row's type in lvTypeNo0. At EOF it keeps the current type, so only the
+                ' EOF test closes the last category.
                 If Not loRs.EOF Then
                     lvTypeNo = bmBase.ValFS(loRs("TypeNo") & "")
 
@@ -212,8 +216,6 @@ Partial Public Class fmAP301
                         .CurrentY += 50
                     End If
                 End If
-
-                lvTypeNo0 = lvTypeNo
 
             Loop
 

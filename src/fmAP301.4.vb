@@ -265,6 +265,7 @@ Partial Public Class fmAP301
                         "    on i.RefCheckNo = c.CheckNo"
             vSQL = vSQL & lsRemark
             vSQL = vSQL & "   AND ( i.RefKPType is NULL or i.RefKPType <> 'NI' )" & _
+                        "   AND i.ItemType <> 'NI' " & _
                         "   AND i.Price >= 0 "
             vSQL = vSQL & " GROUP BY i.RefKPType"
             vSQL = vSQL & " Order By i.RefKPType "
@@ -376,7 +377,6 @@ Partial Public Class fmAP301
                 If chkNoDeptTotal.Checked = True Then
                 Else
                     .AddTable(lsFmtCode, lsTypeNo3, lsMsg, "", "", True)
-                    moPrintForm.AddFGLine(lsTypeNo3)
                     moPrintForm.AddFGLine(lsMsg)
                 End If
             End If
@@ -645,7 +645,7 @@ Partial Public Class fmAP301
 
             lsFmtCode = "<1350#>450#>1000;"
             lsTypeNo3 = _T(" 預收項目#數量#金 額 ;")
-            If loRs.EOF = False Then moPrintForm.AddFGLine(lsTypeNo3)
+            If loRs.EOF = False Then .AddTable(lsFmtCode, "", lsTypeNo3) : moPrintForm.AddFGLine(lsTypeNo3)
             While loRs.EOF = False
                 lsItemName = loRs("ItemName") & ""
                 lnQty = ValFS(loRs("SumQty") & "")
@@ -1543,7 +1543,8 @@ Partial Public Class fmAP301
                     End While
 
 
-                    ' IA lines for the date and shift, minus the excluded checks. Each one is
+                    ' IA lines for the date and shift (and this POS when reported by POS), minus the
+                    ' excluded checks. Each one is
                     ' checked against its check's invoice below.
                     vSQL = "select amt, refcheckno from orderi "
                     vSQL = vSQL & "  left join ocheck"
@@ -1551,6 +1552,9 @@ Partial Public Class fmAP301
                     vSQL = vSQL & " where orderi.orderdate = " & goFC.QuotDate(lvOPDate)
                     vSQL = vSQL & " and orderi.itemtype = 'IA'"
                     vSQL = vSQL & " and ocheck.shiftid = " & QuotStr(lvShiftID)
+                    If mvShiftReportByPOSID = "Y" Then
+                        vSQL = vSQL & " and ocheck.POSID = " & QuotStr(gPOSID)
+                    End If
                     If lsTranCode <> "" Then
                         vSQL = vSQL & lsTranCode
                     End If

@@ -120,7 +120,7 @@ Partial Public Class fmAP301
         Dim vLOrderCnt As Object
         Dim vLCustCnt As Object
         Dim vTQSale As Object
-        Dim vFreeDiff As Decimal
+        Dim vFreeDiff As Object
         Dim vDisDiff As Decimal
         Dim vCheckNo As Object
 
@@ -1192,6 +1192,7 @@ NextLine12:
                 .Paragraph = ""
                 ' Moving back up cancels most of the blank paragraph just printed.
                 .CurrentY = .CurrentY - 250
+                moPrintForm.AddFGLine(vMsg)
                 moPrintForm.AddFGLine("")
 
                 mvAR01SendBuf = mvAR01SendBuf & vMsg & vbCrLf
@@ -1819,7 +1820,7 @@ BottomLine:
 
             ' Price-type D lines are compared with menu Price1 times quantity. Open-price menu
             ' items (OpenCode Y) and groups with zero quantity are skipped. Example: 3 × 100
-            ' charged 240 shows 240(60).
+            ' charged 240 shows 240(60); an item with no menu row shows 240(N/A) and adds nothing.
             If chkPriceTypeD.Checked Then '項目不同總價的列表
                 vSQL = "Select TypeNo, ItemName, PriceCap , sum(qty) as SumQty , sum(Amt) as SumAmt from OrderI "
                 vSQL = vSQL & " Where OPDate = " & FitsDB.goFC.QuotDate(vOPDate)
@@ -1855,7 +1856,7 @@ BottomLine:
                     vSQL = vSQL & " And TypeNo = " & ValFS(vTypeNo)
                     RSTmp = FitsDB.goFC.Execute(vSQL)
                     If RSTmp.EOF Then
-                        vFreeDiff = CDec("N/A")
+                        vFreeDiff = "N/A"
                     Else
                         If RSTmp.Item("OpenCode") & "" = "Y" Then GoTo NextLine18
                         vFreeDiff = ValFS(RSTmp.Item("Price1") & "") * vSQty - vTmpAmt
@@ -2091,8 +2092,8 @@ NextLine18:
             vRemark1 = ""
             vConfirm = ""
 
-            ' The parameter is read as a percentage. The skip test below uses only its numeric
-            ' value.
+            ' The parameter is read as a percentage: 20 lists the checks discounted by more than
+            ' 20% of their order amount.
             If Not FitsDB.goFC.GetParamValue("RPT_CheckDiscount", vConfirm) Then vConfirm = ""
             ' A missing RPT_CheckDiscount, or a value outside 1 to 99, skips the high-discount
             ' check list.
@@ -2124,7 +2125,7 @@ NextLine18:
                 If vOrderAmt1 > 0 Then
                     '折扣金額/總金額:得折數
                     vStr = vDisAmt1 / vOrderAmt1
-                    If vStr > vConfirm Then
+                    If ValFS(vStr) > 1 - vDisRate Then
                         ' The column header is added only before the first listed check.
                         If vAdded = "" Then
                             .AddTable(vTotals, "", vLineBuf)
@@ -2134,7 +2135,7 @@ NextLine18:
                         vMsg = vMsg & vCheckNo & "#"
                         vMsg = vMsg & vDisAmt1 & "#"
                         vMsg = vMsg & vCheckAmt & "#"
-                        vMsg = vMsg & vRemark1 & ";"
+                        vMsg = vMsg & FormatFS(vStr, "0.00") & ";"
 
                         .AddTable(vTotals, "", vMsg)
                     End If

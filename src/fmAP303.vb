@@ -491,9 +491,9 @@ ERR_HANDLE:
             .TextAlign = CType(7, TextAlignSettings)
 
 
-            ' gvProdAPP picks the eight-column layout with the scrap column. Each row's scrap
-            ' value is added only when chkPrintODRate is checked.
-            If gvProdAPP = "Y" Then
+            ' chkPrintODRate picks the eight-column layout with the scrap column, as it does for
+            ' each row's scrap value and the footer.
+            If Me.chkPrintODRate.Checked = True Then
                 lspFmt = "^800#<2400#^1800#>800#>800#>1200#>1000#>1100;"
                 lsHeader = "排名#"
                 lsHeader = lsHeader + "       " + _T("品名") + "#"

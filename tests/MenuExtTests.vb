@@ -37,7 +37,8 @@ Public Class MenuExtTests
         Assert.DoesNotContain("套餐", lsItems)
         Assert.Contains("七分熟", Json("MenuNote.php"))
         Assert.Contains("""dscp"":""廚房""", Json("xxCode.php"))
-        Assert.Equal("[{""userid"":""U1"",""username"":""店長"",""userpwd"":""1234""},{""userid"":""U2"",""username"":""收銀"",""userpwd"":""ab""}]", Json("ID_USER.php"))
+        ' Passwords go out as stored, never decrypted into the file.
+        Assert.Equal("[{""userid"":""U1"",""username"":""店長"",""userpwd"":""" & Trim(HexDump("1234")) & """},{""userid"":""U2"",""username"":""收銀"",""userpwd"":""ab""}]", Json("ID_USER.php"))
     End Sub
 
     <Fact>

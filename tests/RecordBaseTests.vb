@@ -121,6 +121,11 @@ Public Class RecordBaseTests
         Assert.Equal("x", fg(2, 0))
         Assert.Equal("7", fg(2, 1))
         Assert.Equal("", fg(2, 2))
+
+        ' Past the last row the record is empty, and saving it inserts nothing.
+        rs.MoveNext()
+        Assert.True(New APLogRecord(rs).Save(goFC))
+        Assert.Equal("0", goFC.Execute("select count(*) from xxAPLog")(0))
     End Sub
 End Class
 
