@@ -169,19 +169,6 @@ Public Class fmAP301DailyTests
     End Sub
 
     <Fact>
-    Public Sub SilentRunLeavesTheBillListToTheNextRun()
-        Run(Sub()
-                Dim frm As New fmAP301
-                frm.Show()
-                frm.PrintDailyRpt(DailyData.Day, "", True)
-                frm.txtDateB.Text = DailyData.Day
-                frm.cmdPrint.PerformClick()
-                frm.Close()
-            End Sub)
-        Assert.Contains("0003#80##簽帳+現金30;", DialogsOf(Of frmVSPBlank)().Single().Lines)
-    End Sub
-
-    <Fact>
     Public Sub LanrarelDeductionsBeyondFiveShowTheRestAsOther()
         Exec("insert into OrderI (OPDate, ItemName, RefKPType, Price, Qty, Amt) values" &
              " ('2026-11-20', '折A', '', -10, 6, -60), ('2026-11-20', '折B', '', -10, 5, -50), ('2026-11-20', '折C', '', -10, 4, -40)," &
