@@ -1544,8 +1544,7 @@ Partial Public Class fmAP301
 
 
                     ' IA lines for the date and shift (and this POS when reported by POS), minus the
-                    ' excluded checks. Each one is
-                    ' checked against its check's invoice below.
+                    ' excluded checks. Each one is checked against its check's invoice below.
                     vSQL = "select amt, refcheckno from orderi "
                     vSQL = vSQL & "  left join ocheck"
                     vSQL = vSQL & "    on orderi.refcheckno = ocheck.checkno"
