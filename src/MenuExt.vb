@@ -85,7 +85,7 @@ L1:
         Dim JPFILE As String
         Dim UniCodeEncoding As System.Text.UnicodeEncoding
         Dim lsMsg As String
-        Dim lsCovert As String
+        Dim lsConvert As String
         Dim la() As String
 
         mUnicodeMap.Clear()
@@ -112,9 +112,9 @@ L1:
             binary(0) = Convert.ToByte(ValFS("&H" & LeftFS(la(2), 2)))
             binary(1) = Convert.ToByte(ValFS("&H" & RightFS(la(2), 2)))
 
-            lsCovert = UniCodeEncoding.GetString(binary)
+            lsConvert = UniCodeEncoding.GetString(binary)
 
-            mUnicodeMap.Add(la(1), lsCovert)
+            mUnicodeMap.Add(la(1), lsConvert)
 
         Loop
         file.Close()

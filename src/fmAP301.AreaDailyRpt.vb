@@ -38,12 +38,12 @@ Partial Public Class fmAP301
 			.ResetPage(18, "")
 			.vsp.Orientation = orLandscape
 		End With
-		Dim vAM, vPM, vP3, vP4 As Object
+		Dim vMainPayType1, vMainPayType2, vMainPayType3, vMainPayType4 As Object
 		' If no main pay type names are returned, fixed captions are used, so the four pay columns
 		' always have a heading.
-		If getMainPayType(vAM, vPM, vP3, vP4) = False Then
-			vAM = "信用卡" : vPM = "簽帳"
-			vP3 = "PAY3" : vP4 = "PAY4"
+		If getMainPayType(vMainPayType1, vMainPayType2, vMainPayType3, vMainPayType4) = False Then
+			vMainPayType1 = "信用卡" : vMainPayType2 = "簽帳"
+			vMainPayType3 = "PAY3" : vMainPayType4 = "PAY4"
 		End If
 
 		Dim vTitle, vFormat, vSum As Object
@@ -59,7 +59,7 @@ Partial Public Class fmAP301
 		End If
 		' Title, format and every row string must have the same count of fields: 8 + 4 + 6 = 18.
 		vTitle = vTitle & "營業淨額|代小|-禮券抵|預代收|"
-		vTitle = vTitle & "結帳金額|現金|" & vAM & "|" & vPM & "|" & vP3 & "|" & vP4 & ";"
+		vTitle = vTitle & "結帳金額|現金|" & vMainPayType1 & "|" & vMainPayType2 & "|" & vMainPayType3 & "|" & vMainPayType4 & ";"
 		vFormat = vFormat & ">1100|>700|>900|>800|"
 		vFormat = vFormat & ">1100|>1000|>1000|>900|>800|>800;"
 

@@ -27,15 +27,15 @@ Partial Public Class fmAP301
         Dim vDeductAmt As Object
         Dim vPayAmt1, vPayAmt2, vPayAmt3, vPayAmt4 As Object
         Dim vPayTypeAmt As Object
-        Dim vT88PayMethodSTR As String
-        Dim vT88PayMethodAMT As String
-        Dim vT88PayMethodREF As String
-        Dim vT88PayMethodTNS As String
+        Dim vMainPayType1 As String
+        Dim vMainPayType2 As String
+        Dim vMainPayType3 As String
+        Dim vMainPayType4 As String
 
         Dim vCashier As Object
 
-        Dim vChillAmt, vCashTotal, vCheckTotal As Decimal
-        Dim vCount, vTotalChillNum As Integer
+        Dim vCardAmt, vCashTotal, vCheckTotal As Decimal
+        Dim vCount, vTotalCustNum As Integer
         Dim vDisAmt, vOrderTotal As Decimal
         Dim vCheckInAmt, vOtherAmt, vSvcAmt As Decimal
         Dim vBankAmt, vTaxTotal As Decimal
@@ -46,19 +46,19 @@ Partial Public Class fmAP301
         vSvcAmt = 0
         vDisAmt = 0
         vTaxTotal = 0
-        vTotalChillNum = 0
+        vTotalCustNum = 0
         vCheckTotal = 0
         vCashTotal = 0
         vCount = 0
-        vChillAmt = 0
+        vCardAmt = 0
         vBankAmt = 0
         vOtherAmt = 0
         vCheckInAmt = 0
 
-        vT88PayMethodSTR = ""
-        vT88PayMethodAMT = ""
-        vT88PayMethodREF = ""
-        vT88PayMethodTNS = ""
+        vMainPayType1 = ""
+        vMainPayType2 = ""
+        vMainPayType3 = ""
+        vMainPayType4 = ""
 
         vCashier = GetSetting(AppName:="AP7", Section:="KP", Key:="CPrinter", Default:="")
 
@@ -98,7 +98,7 @@ Partial Public Class fmAP301
 
         vOPDate = pvOPDate
         ' Fills the four method labels that name the PayAmt1 to PayAmt4 rows of split bills.
-        getMainPayType(vT88PayMethodSTR, vT88PayMethodAMT, vT88PayMethodREF, vT88PayMethodTNS)
+        getMainPayType(vMainPayType1, vMainPayType2, vMainPayType3, vMainPayType4)
 
         vSQL = " SELECT  CheckNo, BillTime, CheckDate "
         vSQL = vSQL & ", OrderAmt, CustTotal, CheckAmt, CashAmt, DeductAmt "
@@ -197,10 +197,10 @@ Partial Public Class fmAP301
                 moPrintForm.AddFGLine(vE88Caption)
             End If
 
-            Dim vBillCount, vChillCount, vBankCount, vOtherCount, vCheckInCount, vVoid, vDelMark, vInvCashAmt As Object
+            Dim vBillCount, vCardCount, vBankCount, vOtherCount, vCheckInCount, vVoid, vDelMark, vInvCashAmt As Object
 
             vBillCount = 0
-            vChillCount = 0
+            vCardCount = 0
             vBankCount = 0
             vOtherCount = 0
             vCheckInCount = 0
@@ -244,17 +244,17 @@ Partial Public Class fmAP301
                 If vDelMark = "X" Then vVoid = vVoid + 1
                 vCount = vCount + 1 ', 計算 "帳單數"
                 vOrderTotal += vOrderAmt
-                vTotalChillNum += vCustTotal
+                vTotalCustNum += vCustTotal
                 vCheckTotal += vCheckAmt
                 vCashTotal += vCashAmt
                 vSvcAmt += vServiceAmt
                 vDisAmt += vDiscountAmt
                 vTaxTotal += vTaxAmt
 
-                Dim vChillNumT As Object = 0
+                Dim vInvCountT As Object = 0
                 Dim vCredCardT As Object = ""
 
-                ' vChillNumT counts the bill's non-deleted invoices, and vCredCardT joins their
+                ' vInvCountT counts the bill's non-deleted invoices, and vCredCardT joins their
                 ' card types in row order. When neither flag is set both stay empty.
                 If chkInvCash.Checked Or gvInputCardType = "Y" Then
                     vSQL = "SELECT * FROM INVOICE "
@@ -263,7 +263,7 @@ Partial Public Class fmAP301
                     rs2 = goFC.Execute(vSQL)
 
                     Do Until rs2.EOF
-                        vChillNumT += 1
+                        vInvCountT += 1
                         vCredCardT = vCredCardT & rs2!CardType & ""
                         rs2.MoveNext()
                     Loop
@@ -279,7 +279,7 @@ Partial Public Class fmAP301
                 ' invoice lookup off vInvCashAmt stays 0.
                 If vCashAmt > 0 Then
                     vBillCount += 1
-                    If vChillNumT > 0 Then
+                    If vInvCountT > 0 Then
                         vInvCashAmt += vCashAmt
                     End If
                 End If
@@ -312,8 +312,8 @@ Partial Public Class fmAP301
                 Select Case vPayType
                     Case ""
                     Case "1"
-                        vChillAmt += vCheckAmt - vCashAmt
-                        vChillCount += 1
+                        vCardAmt += vCheckAmt - vCashAmt
+                        vCardCount += 1
                     Case "2"
                         vBankAmt += vCheckAmt - vCashAmt
                         vBankCount += 1
@@ -321,7 +321,7 @@ Partial Public Class fmAP301
                         vOtherAmt += vCheckAmt - vCashAmt
                         vOtherCount += 1
                     Case "X"
-                        vChillAmt += vPayAmt1
+                        vCardAmt += vPayAmt1
                         vBankAmt += vPayAmt2
                         vOtherAmt += vPayAmt3
                         vCheckInAmt += vPayAmt4
@@ -383,7 +383,7 @@ Partial Public Class fmAP301
                             If gvInputCardType = "Y" And vCredCardT <> "" Then
                                 vE88Caption = "##" & FormatFS(vPayAmt1, "#,##0") & "#" & vCredCardT & ";"
                             Else
-                                vE88Caption = "##" & FormatFS(vPayAmt1, "#,##0") & "#" & vT88PayMethodSTR & ";"
+                                vE88Caption = "##" & FormatFS(vPayAmt1, "#,##0") & "#" & vMainPayType1 & ";"
                             End If
 
                             .AddTable(vE88Width, vE88Header, vE88Caption, "", "", True)
@@ -391,19 +391,19 @@ Partial Public Class fmAP301
                         End If
 
                         If vPayAmt2 <> 0 Then
-                            vE88Caption = "##" & FormatFS(vPayAmt2, "#,##0") & "#" & vT88PayMethodAMT & ";"
+                            vE88Caption = "##" & FormatFS(vPayAmt2, "#,##0") & "#" & vMainPayType2 & ";"
                             .AddTable(vE88Width, vE88Header, vE88Caption, "", "", True)
                             moPrintForm.AddFGLine(vE88Caption)
                         End If
 
                         If vPayAmt3 <> 0 Then
-                            vE88Caption = "##" & FormatFS(vPayAmt3, "#,##0") & "#" & vT88PayMethodREF & ";"
+                            vE88Caption = "##" & FormatFS(vPayAmt3, "#,##0") & "#" & vMainPayType3 & ";"
                             .AddTable(vE88Width, vE88Header, vE88Caption, "", "", True)
                             moPrintForm.AddFGLine(vE88Caption)
                         End If
 
                         If vPayAmt4 <> 0 Then
-                            vE88Caption = "##" & FormatFS(vPayAmt4, "#,##0") & "#" & vT88PayMethodTNS & ";"
+                            vE88Caption = "##" & FormatFS(vPayAmt4, "#,##0") & "#" & vMainPayType4 & ";"
                             .AddTable(vE88Width, vE88Header, vE88Caption, "", "", True)
                             moPrintForm.AddFGLine(vE88Caption)
                         End If
@@ -428,7 +428,7 @@ Partial Public Class fmAP301
             If vVoid > 0 Then
                 vE88Caption = vE88Caption & _T("(作廢") & CStr(vVoid) & _T("筆)")
             End If
-            vE88Caption = vE88Caption & _T(", 客數:") & FormatFS(vTotalChillNum, "#,##0") & ";"
+            vE88Caption = vE88Caption & _T(", 客數:") & FormatFS(vTotalCustNum, "#,##0") & ";"
 
             vE88Width = "^3200;"
             .AddTable(vE88Width, "", vE88Caption)
@@ -443,16 +443,16 @@ Partial Public Class fmAP301
             vE88Width = "^1400#^600#>1400;"
 
             '------------- 現金發票
-            Dim vInvCnt As Object = 0
-            ' vInvCnt holds the day's summed invoice amount, including invoices on non-cash bills,
-            ' not a count of invoices.
+            Dim vInvSumAmt As Object = 0
+            ' vInvSumAmt holds the day's summed invoice amount, including invoices on non-cash
+            ' bills.
             If chkInvCash.Checked Then
                 vSQL = "SELECT Sum(InvAmt) as SumAmt FROM INVOICE "
                 vSQL = vSQL & " Where OPDate = " & goFC.QuotDate(vOPDate)
                 vSQL = vSQL & "   AND DelMark <> 'X' "
                 rs2 = goFC.Execute(vSQL)
                 If Not rs2.EOF Then
-                    vInvCnt = ValFS(rs2!SumAmt & "")
+                    vInvSumAmt = ValFS(rs2!SumAmt & "")
                 End If
                 .FontBold = False
                 vE88InvWidth = "<1250#>1400;"
@@ -467,7 +467,7 @@ Partial Public Class fmAP301
                 moPrintForm.AddFGLine(vE88Caption)
 
                 '-------------- 發票合計
-                vE88Caption = _T("發票合計") & "#" & FormatFS(vInvCnt, gAmtFmt)
+                vE88Caption = _T("發票合計") & "#" & FormatFS(vInvSumAmt, gAmtFmt)
                 .AddTable(vE88InvWidth, "", vE88Caption & ";")
                 moPrintForm.AddFGLine(vE88Caption)
                 .CurrentY += 100

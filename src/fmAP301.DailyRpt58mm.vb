@@ -32,7 +32,7 @@ Partial Public Class fmAP301
         Dim lvOrderTotal, lvCheckTotal, lvCashTotal, lvServiceTotal, lvDiscountTotal, lvTaxTotal As Decimal
         lvOrderTotal = 0 : lvServiceTotal = 0 : lvDiscountTotal = 0 : lvTaxTotal = 0
         lvCustAmt = 0 : lvCheckTotal = 0 : lvCashTotal = 0 : lvCheckCnt = 0
-        Dim lvTW1 As String = "", lvTW2 As String = "", lvTW3 As String = "", lvTW4 As String = ""
+        Dim lvMainPayType1 As String = "", lvMainPayType2 As String = "", lvMainPayType3 As String = "", lvMainPayType4 As String = ""
         ' local column variables -----------------------------------------------------------------------------end
 
         Me.Cursor = Cursors.WaitCursor
@@ -42,7 +42,7 @@ Partial Public Class fmAP301
         moPrintForm.vsp.StartDoc()
         lvOPDate = pvOPDate
 
-        Call getMainPayType(lvTW1, lvTW2, lvTW3, lvTW4)
+        Call getMainPayType(lvMainPayType1, lvMainPayType2, lvMainPayType3, lvMainPayType4)
 
         ' 取出 OCHECK 之資料,若沒有則表示:招待
         vSQL = " SELECT  CheckNo, BillTime, CheckDate "

@@ -41,7 +41,7 @@ Partial Public Class fmAP301
         Dim lvSumAvgAmt As Decimal
         Dim lvCheckCnt, AvgCountOrder1 As Integer
         Dim SumPayAmtAdj, lvNetSales As Object
-        Dim lvCBMKPTYPE As String
+        Dim lvHS_TXNDetail As String
         Dim lvCheckSA, ItemFreeAmt As Object
         Dim KPTYPE As String
         Dim SumRcptAmtAdj As Object
@@ -241,13 +241,13 @@ Partial Public Class fmAP301
                 End If
 
                 KPTYPE = "" : KPTPDSCP = "" : Line4 = 0
-                lvCBMKPTYPE = ""
+                lvHS_TXNDetail = ""
                 ' HS_TXNDetail turns the department netting on. When the parameter is missing it
                 ' counts as off, and the value is upper-cased before the Y test.
-                If Not goFC.GetParamValue("HS_TXNDetail", lvCBMKPTYPE) Then
-                    lvCBMKPTYPE = ""
+                If Not goFC.GetParamValue("HS_TXNDetail", lvHS_TXNDetail) Then
+                    lvHS_TXNDetail = ""
                 Else
-                    lvCBMKPTYPE = UCase(lvCBMKPTYPE)
+                    lvHS_TXNDetail = UCase(lvHS_TXNDetail)
                 End If
                 SumRcptAmtAdj = 0
                 Do While Not rs.EOF
@@ -313,7 +313,7 @@ Partial Public Class fmAP301
                         End If
 
                         '異動項目
-                        If lvCBMKPTYPE = "Y" Then
+                        If lvHS_TXNDetail = "Y" Then
                             ' With HS_TXNDetail = Y, this department's negative-price rows are
                             ' netted into its slip row only. SumRcptAmtAdj collects them so the
                             ' slip discount row at 417 can be reduced by the same amount. This
@@ -467,7 +467,7 @@ Partial Public Class fmAP301
                 ' it. Only the slip row is reduced. For example, discount items of -300, of which
                 ' -120 was already netted into department slip rows, give a slip D row of 180.
                 lvSumDOAmt = lvTotalIAmt
-                If lvCBMKPTYPE = "Y" Then
+                If lvHS_TXNDetail = "Y" Then
                     lvTotalIAmt = lvTotalIAmt - SumRcptAmtAdj
                 End If
                 fgSlip.AddItem("D" & vbTab & _T("折價合計") & vbTab & lvTotalIAmt * -1)

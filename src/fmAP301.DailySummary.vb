@@ -41,16 +41,16 @@ Partial Public Class fmAP301
         Dim vLineBuf As String
         Dim vItemName As Object
         Dim vOPDate As Object
-        Dim vSType As String
-        Dim vSellType As String
-        Dim vStraulType As String
-        Dim vTitle As String
+        Dim vMainPayType1 As String
+        Dim vMainPayType2 As String
+        Dim vMainPayType3 As String
+        Dim vMainPayType4 As String
         Dim vPosInfo As Object
         Dim vShiftID As Object
         Dim vShiftName As Object
         Dim vTmpAmt As Decimal
         Dim vSChk As Object
-        Dim vMSHcpToday As Object
+        Dim vCashOutToday As Object
         Dim vCSales As Object
         Dim vTypeNo As Object
         Dim vFreeAmt1 As Decimal
@@ -141,14 +141,14 @@ Partial Public Class fmAP301
         vMsg = _T("上傳時間: ") & FormatFS(Now, "YYYY-MM-DD HH:mm")
         mvAR01SendBuf = mvAR01SendBuf & vMsg & vbCrLf
 
-        vSType = ""
-        vSellType = ""
-        vStraulType = ""
-        vTitle = ""
+        vMainPayType1 = ""
+        vMainPayType2 = ""
+        vMainPayType3 = ""
+        vMainPayType4 = ""
 
-        ' The four values are filled by reference. vSType and vSellType decide the card line
-        ' per terminal and the line without the charge amount.
-        getMainPayType(vSType, vSellType, vStraulType, vTitle)
+        ' The four values are filled by reference. vMainPayType1 and vMainPayType2 decide the card
+        ' line per terminal and the line without the charge amount.
+        getMainPayType(vMainPayType1, vMainPayType2, vMainPayType3, vMainPayType4)
 
         '檢查基底檔OCHECK
         vSQL = ""
@@ -722,7 +722,7 @@ NextRemark:
 
             ' The line without the charge amount is printed only for the 簽帳 payment setup. It
             ' also needs either a positive PayAmt2 or a gStoreID starting with that prefix.
-            If vSellType = _T("簽帳") Then
+            If vMainPayType2 = _T("簽帳") Then
                 If (vPayAmt2 > 0) Or LeftFS(gStoreID, 2) = _T("老虎") Then
                     vMsg = _T("(不含簽帳金額: ") & FormatFS(vRead - vPayAmt2, gAmtFmt) & ")"
                     .FontSize = 10
@@ -1216,7 +1216,7 @@ NextLine12:
                 .AddTable(vTotals, "", vLineBuf)
                 moPrintForm.AddFGLine(vLineBuf)
             End If
-            vMSHcpToday = 0
+            vCashOutToday = 0
             Do While Not RSData.EOF
                 ' The check number is shown from its eighth character on.
                 vCheckNo = Mid(RSData.Item("CheckNo") & "", 8)
@@ -1224,7 +1224,7 @@ NextLine12:
                 vTmpAmt = ValFS(RSData.Item("Amt") & "")
                 vShiftName = RSData.Item("ShiftName") & ""
 
-                vMSHcpToday = vMSHcpToday + vTmpAmt
+                vCashOutToday = vCashOutToday + vTmpAmt
 
                 vMsg = ""
                 vMsg = vMsg & vShiftName & "#"
@@ -1236,21 +1236,21 @@ NextLine12:
                 RSData.MoveNext()
             Loop
 
-            vCheckLast = vMSHcpToday
+            vCheckLast = vCashOutToday
             .FontSize = 11
             .FontBold = True
-            If vMSHcpToday <> 0 Then
-                vMsg = _T("   支出合計: ") & FormatFS(vMSHcpToday, gAmtFmt)
+            If vCashOutToday <> 0 Then
+                vMsg = _T("   支出合計: ") & FormatFS(vCashOutToday, gAmtFmt)
                 .Paragraph = (vMsg)
                 moPrintForm.AddFGLine(vMsg)
             End If
             .CurrentY = .CurrentY + 100
             moPrintForm.AddFGLine("")
 
-            fgSlip.AddItem("D" & vbTab & _T("支出") & vbTab & vMSHcpToday * -1)
+            fgSlip.AddItem("D" & vbTab & _T("支出") & vbTab & vCashOutToday * -1)
             ' CashOut and the slip row store expenses with the sign reversed.
-            muDaySum.CashOut = vMSHcpToday * -1
-            If vMSHcpToday <> 0 Then
+            muDaySum.CashOut = vCashOutToday * -1
+            If vCashOutToday <> 0 Then
                 mvAR01SendBuf = mvAR01SendBuf & vMsg & vbCrLf
             End If
 
@@ -1424,7 +1424,7 @@ NextLine12:
 
                     ' For the 信用卡 payment setup, each terminal's PayAmt1 is shown as its card
                     ' total.
-                    If vSType = _T("信用卡") Then
+                    If vMainPayType1 = _T("信用卡") Then
                         vSQL = "SELECT Sum(PayAmt1) as SumAmt  "
                         vSQL = vSQL & " FROM OCHECK "
                         vSQL = vSQL & " Where OPDate = " & FitsDB.goFC.QuotDate(vOPDate)

@@ -54,7 +54,7 @@ Partial Public Class fmAP301
         SetChkSetting(sender, "")
     End Sub
 
-    Private Sub txtDateB_DoubleClick1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDateB.DoubleClick
+    Private Sub txtDateB_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDateB.DoubleClick
         ' Any runtime error goes to ErrorProc, and Resume Next then continues with the following
         ' statement.
         On Error GoTo L1
@@ -283,7 +283,7 @@ L1:
         SetChkSetting(sender, "")
     End Sub
 
-    Private Sub chkFreeLi_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkFreeList.CheckedChanged
+    Private Sub chkFreeList_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkFreeList.CheckedChanged
         SetChkSetting(sender, "")
     End Sub
 

@@ -214,7 +214,7 @@ Partial Public Class fmAP301
         moPrintForm.AddFGLine(vlPrintData)
 
         '以下為作廢發票未稅整理
-        Dim etc0D1, etc0D2, etc0D As Object
+        Dim vlVoidAmt, vlVoidSum, vlVoidCount As Object
 
         bmADODB.vSQL = "SELECT * "
         bmADODB.vSQL = bmADODB.vSQL & " From INVOICE "
@@ -225,24 +225,24 @@ Partial Public Class fmAP301
         ' ones below are disjoint and printed as separate groups.
         bmADODB.vSQL = bmADODB.vSQL & "   AND (BNo <> '00' or BNo is null) "
         rsInv = FitsDB.goFC.Execute(bmADODB.vSQL)
-        etc0D = 0
-        etc0D1 = 0
-        etc0D2 = 0
+        vlVoidCount = 0
+        vlVoidAmt = 0
+        vlVoidSum = 0
         Do While rsInv.EOF = False
           '作廢
-          etc0D1 = ValFS(rsInv.Item("InvAmt") & "")
-          vlPrintData = _T("作廢: ", "") & rsInv.Item("InvNo") & " (" & etc0D1 & ")"
+          vlVoidAmt = ValFS(rsInv.Item("InvAmt") & "")
+          vlPrintData = _T("作廢: ", "") & rsInv.Item("InvNo") & " (" & vlVoidAmt & ")"
           .Paragraph = vlPrintData
           moPrintForm.AddFGLine(vlPrintData)
 
-          etc0D = etc0D + 1
-          etc0D2 = etc0D2 + etc0D1
+          vlVoidCount = vlVoidCount + 1
+          vlVoidSum = vlVoidSum + vlVoidAmt
 
           rsInv.MoveNext()
         Loop
-        vlPrintData = _T("作廢張數: ", "") & etc0D
-        If etc0D > 0 Then
-          vlPrintData = vlPrintData & _T(" 金額:", "") & etc0D2
+        vlPrintData = _T("作廢張數: ", "") & vlVoidCount
+        If vlVoidCount > 0 Then
+          vlPrintData = vlPrintData & _T(" 金額:", "") & vlVoidSum
         End If
         .Paragraph = vlPrintData
         moPrintForm.AddFGLine(vlPrintData)
@@ -255,27 +255,27 @@ Partial Public Class fmAP301
         ' group stands apart.
         bmADODB.vSQL = bmADODB.vSQL & "   AND DelMark <> '' AND BNo = '00' "
         rsInv = FitsDB.goFC.Execute(bmADODB.vSQL)
-        etc0D = 0
-        etc0D1 = 0
-        etc0D2 = 0
+        vlVoidCount = 0
+        vlVoidAmt = 0
+        vlVoidSum = 0
         Do While rsInv.EOF = False
-          If etc0D = 0 Then
+          If vlVoidCount = 0 Then
             .DrawLine(.CurrentX, .CurrentY, .CurrentX + PL_WIDTH, .CurrentY)
           End If
           '作廢
-          etc0D1 = ValFS(rsInv.Item("InvAmt") & "")
-          vlPrintData = _T("作廢: ", "") & rsInv.Item("InvNo") & " (" & etc0D1 & ")"
+          vlVoidAmt = ValFS(rsInv.Item("InvAmt") & "")
+          vlPrintData = _T("作廢: ", "") & rsInv.Item("InvNo") & " (" & vlVoidAmt & ")"
           .Paragraph = vlPrintData
           moPrintForm.AddFGLine(vlPrintData)
 
-          etc0D = etc0D + 1
-          etc0D2 = etc0D2 + etc0D1
+          vlVoidCount = vlVoidCount + 1
+          vlVoidSum = vlVoidSum + vlVoidAmt
 
           rsInv.MoveNext()
         Loop
-        If etc0D > 0 Then
-          vlPrintData = _T("補註作廢: ", "") & etc0D
-          vlPrintData = vlPrintData & _T(" 合計:", "") & etc0D2
+        If vlVoidCount > 0 Then
+          vlPrintData = _T("補註作廢: ", "") & vlVoidCount
+          vlPrintData = vlPrintData & _T(" 合計:", "") & vlVoidSum
           .Paragraph = vlPrintData
           moPrintForm.AddFGLine(vlPrintData)
           .DrawLine(.CurrentX, .CurrentY, .CurrentX + PL_WIDTH, .CurrentY)

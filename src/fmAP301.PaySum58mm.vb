@@ -303,8 +303,8 @@ NextCheck:
 
             '依付款方式加總
             .TextAlign = CType(6, VSPrinter8Lib.TextAlignSettings)
-            Dim ofdp1 As String = "", ofdp2 As String = "", ofdp3 As String = "", ofdp4 As String = ""
-            Call bmBK3.getMainPayType(ofdp1, ofdp2, ofdp3, ofdp4)
+            Dim lvMainPayType1 As String = "", lvMainPayType2 As String = "", lvMainPayType3 As String = "", lvMainPayType4 As String = ""
+            Call bmBK3.getMainPayType(lvMainPayType1, lvMainPayType2, lvMainPayType3, lvMainPayType4)
 
             ' Three columns from here on: name, count and amount.
             lcFormat = "<1100#>700#>900;"
@@ -314,27 +314,27 @@ NextCheck:
 
             ' A slot is skipped only when its count, its sum and its configured name are all
             ' empty or zero. A named slot therefore prints even with zero activity.
-            If lvCntP1 = 0 And lnSumP1 = 0 And ofdp1 = "" Then
+            If lvCntP1 = 0 And lnSumP1 = 0 And lvMainPayType1 = "" Then
             Else
-                lctmpStr = ofdp1 & "#" & lvCntP1 & _T("筆") & "#" & FormatFS(lnSumP1, gAmtFmt)
+                lctmpStr = lvMainPayType1 & "#" & lvCntP1 & _T("筆") & "#" & FormatFS(lnSumP1, gAmtFmt)
                 .AddTable(lcFormat, "", lctmpStr & ";")
                 moPrintForm.AddFGLine(lctmpStr)
             End If
-            If lvCntP2 = 0 And lnSumP2 = 0 And ofdp2 = "" Then
+            If lvCntP2 = 0 And lnSumP2 = 0 And lvMainPayType2 = "" Then
             Else
-                lctmpStr = ofdp2 & "#" & lvCntP2 & _T("筆") & "#" & FormatFS(lnSumP2, gAmtFmt)
+                lctmpStr = lvMainPayType2 & "#" & lvCntP2 & _T("筆") & "#" & FormatFS(lnSumP2, gAmtFmt)
                 .AddTable(lcFormat, "", lctmpStr & ";")
                 moPrintForm.AddFGLine(lctmpStr)
             End If
-            If lvCntP3 = 0 And lnSumP3 = 0 And ofdp3 = "" Then
+            If lvCntP3 = 0 And lnSumP3 = 0 And lvMainPayType3 = "" Then
             Else
-                lctmpStr = ofdp3 & "#" & lvCntP3 & _T("筆") & "#" & FormatFS(lnSumP3, gAmtFmt)
+                lctmpStr = lvMainPayType3 & "#" & lvCntP3 & _T("筆") & "#" & FormatFS(lnSumP3, gAmtFmt)
                 .AddTable(lcFormat, "", lctmpStr & ";")
                 moPrintForm.AddFGLine(lctmpStr)
             End If
-            If lvCntP4 = 0 And lnSumP4 = 0 And ofdp4 = "" Then
+            If lvCntP4 = 0 And lnSumP4 = 0 And lvMainPayType4 = "" Then
             Else
-                lctmpStr = ofdp4 & "#" & lvCntP4 & _T("筆") & "#" & FormatFS(lnSumP4, gAmtFmt)
+                lctmpStr = lvMainPayType4 & "#" & lvCntP4 & _T("筆") & "#" & FormatFS(lnSumP4, gAmtFmt)
                 .AddTable(lcFormat, "", lctmpStr & ";")
                 moPrintForm.AddFGLine(lctmpStr)
             End If
@@ -390,30 +390,30 @@ NextCheck:
             ' a name, even at zero. The send buffer below gets a slot line only when its sum
             ' is above zero.
             fgSlip.AddItem("D" & vbTab & _T("現金收入") & vbTab & lnTotalDayCashAmt)
-            If ofdp1 <> "" Then fgSlip.AddItem("D" & vbTab & ofdp1 & vbTab & ValFS(lnSumP1))
-            If ofdp2 <> "" Then fgSlip.AddItem("D" & vbTab & ofdp2 & vbTab & ValFS(lnSumP2))
-            If ofdp3 <> "" Then fgSlip.AddItem("D" & vbTab & ofdp3 & vbTab & ValFS(lnSumP3))
-            If ofdp4 <> "" Then fgSlip.AddItem("D" & vbTab & ofdp4 & vbTab & ValFS(lnSumP4))
+            If lvMainPayType1 <> "" Then fgSlip.AddItem("D" & vbTab & lvMainPayType1 & vbTab & ValFS(lnSumP1))
+            If lvMainPayType2 <> "" Then fgSlip.AddItem("D" & vbTab & lvMainPayType2 & vbTab & ValFS(lnSumP2))
+            If lvMainPayType3 <> "" Then fgSlip.AddItem("D" & vbTab & lvMainPayType3 & vbTab & ValFS(lnSumP3))
+            If lvMainPayType4 <> "" Then fgSlip.AddItem("D" & vbTab & lvMainPayType4 & vbTab & ValFS(lnSumP4))
 
             lctmpStr = "=>" & _T("現金收入") & ": " & lnTotalDayCashAmt
             mvAR01SendBuf = mvAR01SendBuf & lctmpStr & vbCrLf
             If ValFS(lnSumP1) > 0 Then
-                lctmpStr = "=>" & ofdp1 & ": " & lnSumP1
+                lctmpStr = "=>" & lvMainPayType1 & ": " & lnSumP1
                 mvAR01SendBuf = mvAR01SendBuf & lctmpStr & vbCrLf
             End If
 
             If ValFS(lnSumP2) > 0 Then
-                lctmpStr = "=>" & ofdp2 & ": " & lnSumP2
+                lctmpStr = "=>" & lvMainPayType2 & ": " & lnSumP2
                 mvAR01SendBuf = mvAR01SendBuf & lctmpStr & vbCrLf
             End If
 
             If ValFS(lnSumP3) > 0 Then
-                lctmpStr = "=>" & ofdp3 & ": " & lnSumP3
+                lctmpStr = "=>" & lvMainPayType3 & ": " & lnSumP3
                 mvAR01SendBuf = mvAR01SendBuf & lctmpStr & vbCrLf
             End If
 
             If ValFS(lnSumP4) > 0 Then
-                lctmpStr = "=>" & ofdp4 & ": " & lnSumP4
+                lctmpStr = "=>" & lvMainPayType4 & ": " & lnSumP4
                 mvAR01SendBuf = mvAR01SendBuf & lctmpStr & vbCrLf
             End If
 

@@ -35,7 +35,7 @@ Partial Public Class fmAP301
         Dim decTotalPayType1 As Decimal, decTotalPayType2 As Decimal
         Dim decTotalPayType3 As Decimal, decTotalPayType4 As Decimal
         Dim decTotalService As Decimal
-        Dim dbAdapter As FitsRS, dbAdapter2 As FitsRS, dbAdapter3 As FitsRS
+        Dim rsCheck As FitsRS, rsOrder As FitsRS, rsTmp As FitsRS
         Dim sCustNames As String
         Dim decTotalQty As Decimal
         Dim sVipNo As String
@@ -103,11 +103,11 @@ Partial Public Class fmAP301
                 ' The shift break relies on this ordering. Without ShiftID first, a shift could
                 ' appear in several groups, each with its own partial subtotal and page.
                 bmADODB.vSQL = bmADODB.vSQL & " order by ShiftID, CheckNo "
-                dbAdapter = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
-                While False = dbAdapter.EOF
+                rsCheck = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                While False = rsCheck.EOF
                     ' Appending "" turns a NULL field into an empty string before CStr.
-                    sShiftID = CStr(dbAdapter.Item("ShiftID") & "")
-                    sShift = CStr(dbAdapter.Item("ShiftName") & "")
+                    sShiftID = CStr(rsCheck.Item("ShiftID") & "")
+                    sShift = CStr(rsCheck.Item("ShiftName") & "")
                     ' Rows arrive sorted by ShiftID, so a change of shift closes the previous
                     ' group. Its subtotal row and a new page come first, then the heading for the
                     ' new shift.
@@ -188,28 +188,28 @@ Partial Public Class fmAP301
                         fmBlank.AddFGLine(sBrief)
 
                     End If
-                    sCheckNo = CStr(dbAdapter.Item("CheckNo") & "")
-                    sCustTotal = CStr(bmBase.ValFS(CStr(dbAdapter.Item("CustTotal") & "")))        '入帳金額
-                    sService = CStr(bmBase.ValFS(CStr(dbAdapter.Item("Service") & "")))        '服務費
-                    decCheckAmt = bmBase.ValFS(CStr(dbAdapter.Item("CheckAmt") & ""))          '帳單金額
-                    decOrderAmt = bmBase.ValFS(CStr(dbAdapter.Item("OrderAmt") & ""))        '原始金額
-                    decCashAmt = bmBase.ValFS(CStr(dbAdapter.Item("CashAmt") & ""))         '實收現金
-                    dblAmt1 = bmBase.ValFS(CStr(dbAdapter.Item("PayAmt1") & ""))
-                    dblAmt2 = bmBase.ValFS(CStr(dbAdapter.Item("PayAmt2") & ""))
-                    dblAmt3 = bmBase.ValFS(CStr(dbAdapter.Item("PayAmt3") & ""))
-                    dblAmt4 = bmBase.ValFS(CStr(dbAdapter.Item("PayAmt4") & ""))
-                    decDiscount = bmBase.ValFS(CStr(dbAdapter.Item("Discount") & ""))        '折扣金額
-                    sVipNo = CStr(dbAdapter.Item("VIPNo") & "")
+                    sCheckNo = CStr(rsCheck.Item("CheckNo") & "")
+                    sCustTotal = CStr(bmBase.ValFS(CStr(rsCheck.Item("CustTotal") & "")))        '入帳金額
+                    sService = CStr(bmBase.ValFS(CStr(rsCheck.Item("Service") & "")))        '服務費
+                    decCheckAmt = bmBase.ValFS(CStr(rsCheck.Item("CheckAmt") & ""))          '帳單金額
+                    decOrderAmt = bmBase.ValFS(CStr(rsCheck.Item("OrderAmt") & ""))        '原始金額
+                    decCashAmt = bmBase.ValFS(CStr(rsCheck.Item("CashAmt") & ""))         '實收現金
+                    dblAmt1 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt1") & ""))
+                    dblAmt2 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt2") & ""))
+                    dblAmt3 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt3") & ""))
+                    dblAmt4 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt4") & ""))
+                    decDiscount = bmBase.ValFS(CStr(rsCheck.Item("Discount") & ""))        '折扣金額
+                    sVipNo = CStr(rsCheck.Item("VIPNo") & "")
 
                     bmADODB.vSQL = "select * from orderh "
                     ' Only the first orderh row supplies the table name. No row leaves the column
                     ' blank.
                     bmADODB.vSQL = bmADODB.vSQL & " where checkno = " & bmBase.QuotStr(sCheckNo, False)
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
-                    If dbAdapter3.EOF Then
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    If rsTmp.EOF Then
                         sTableNames = ""
                     Else
-                        sTableNames = CStr(dbAdapter3.Item("TblName") & "")
+                        sTableNames = CStr(rsTmp.Item("TblName") & "")
                     End If
 
                     ' sCustTotal and sService are strings kept for printing. Adding them to
@@ -229,7 +229,7 @@ Partial Public Class fmAP301
                     bmADODB.vSQL = bmADODB.vSQL & " where checkno = " & bmBase.QuotStr(sCheckNo, False)
                     bmADODB.vSQL = bmADODB.vSQL & "  And DelMark <> 'X' "
                     bmADODB.vSQL = bmADODB.vSQL & " order by invno "
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
 
 
                     ' Invoice numbers are joined with commas in InvNo order. A check without
@@ -237,21 +237,21 @@ Partial Public Class fmAP301
                     sInvNoAll = ""
                     decInvAmt = 0
 
-                    While Not dbAdapter3.EOF
+                    While Not rsTmp.EOF
                         If sInvNoAll <> "" Then sInvNoAll = sInvNoAll & ","
-                        sInvNoAll = sInvNoAll & CStr(dbAdapter3("InvNo") & "")
-                        decInvAmt = decInvAmt + bmBase.ValFS(CStr(dbAdapter3("InvAmt") & ""))
-                        dbAdapter3.MoveNext()
+                        sInvNoAll = sInvNoAll & CStr(rsTmp("InvNo") & "")
+                        decInvAmt = decInvAmt + bmBase.ValFS(CStr(rsTmp("InvAmt") & ""))
+                        rsTmp.MoveNext()
                     End While
 
                     bmADODB.vSQL = "select * from Cust "
                     bmADODB.vSQL = bmADODB.vSQL & " where CustNo = " & bmBase.QuotStr(sVipNo, False)
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
 
-                    If dbAdapter3.EOF Then
+                    If rsTmp.EOF Then
                         sCustNames = ""
                     Else
-                        sCustNames = CStr(dbAdapter3.Item("CustName") & "")
+                        sCustNames = CStr(rsTmp.Item("CustName") & "")
                     End If
 
 
@@ -262,11 +262,11 @@ Partial Public Class fmAP301
                     bmADODB.vSQL = bmADODB.vSQL & " where refcheckno = " & bmBase.QuotStr(sCheckNo, False)
                     bmADODB.vSQL = bmADODB.vSQL & " and Price < 0"
                     bmADODB.vSQL = bmADODB.vSQL & " and RefKPType <> '' "
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
-                    If dbAdapter3.EOF Then                        '金額減掉
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    If rsTmp.EOF Then                        '金額減掉
                         dblDisCount = 0
                     Else
-                        dblDisCount = bmBase.ValFS(CStr(dbAdapter3.Item("SumAmt") & "")) * -1
+                        dblDisCount = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & "")) * -1
                     End If
                     decTotalKPDecAmt = decTotalKPDecAmt + dblDisCount
 
@@ -274,11 +274,11 @@ Partial Public Class fmAP301
                     bmADODB.vSQL = bmADODB.vSQL & " where refcheckno = " & bmBase.QuotStr(sCheckNo, False)
                     bmADODB.vSQL = bmADODB.vSQL & " and Price < 0"
                     bmADODB.vSQL = bmADODB.vSQL & " and RefKPType = '' "
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
-                    If dbAdapter.EOF Then                        '金額減掉
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    If rsCheck.EOF Then                        '金額減掉
                         dblAmt10 = 0
                     Else
-                        dblAmt10 = bmBase.ValFS(CStr(dbAdapter3.Item("SumAmt") & "")) * -1
+                        dblAmt10 = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & "")) * -1
                     End If
                     decTotalPDecAmt = decTotalPDecAmt + dblAmt10
 
@@ -291,11 +291,11 @@ Partial Public Class fmAP301
                     bmADODB.vSQL = bmADODB.vSQL & " where refcheckno = " & bmBase.QuotStr(sCheckNo, False)
                     bmADODB.vSQL = bmADODB.vSQL & " and price <> 0 "
                     bmADODB.vSQL = bmADODB.vSQL & " and amt = 0 "
-                    dbAdapter3 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
-                    If dbAdapter.EOF Then                        '特殊服務費
+                    rsTmp = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    If rsCheck.EOF Then                        '特殊服務費
                         decTotalSP = 0
                     Else
-                        decTotalSP = bmBase.ValFS(CStr(dbAdapter3.Item("SumAmt") & ""))
+                        decTotalSP = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & ""))
                     End If
                     decSaveSP = decSaveSP + decTotalSP
 
@@ -336,17 +336,17 @@ Partial Public Class fmAP301
                     bmADODB.vSQL = "Select * From OrderI"
                     bmADODB.vSQL = bmADODB.vSQL & " where refcheckno = " & bmBase.QuotStr(sCheckNo, False)
                     bmADODB.vSQL = bmADODB.vSQL & " Order By FileDate, ListNo"
-                    dbAdapter2 = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
+                    rsOrder = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
                     .FontSize = 9
-                    While Not dbAdapter2.EOF
-                        sOrderNo = CStr(dbAdapter2.Item("ListNo") & "")        '順序號
-                        sOrderTime = CStr(dbAdapter2.Item("OrderTime") & "")   '下單時間
-                        sItemName = CStr(dbAdapter2.Item("ItemName") & "")     '品項名稱
+                    While Not rsOrder.EOF
+                        sOrderNo = CStr(rsOrder.Item("ListNo") & "")        '順序號
+                        sOrderTime = CStr(rsOrder.Item("OrderTime") & "")   '下單時間
+                        sItemName = CStr(rsOrder.Item("ItemName") & "")     '品項名稱
                         ' A NULL Qty, Price or Amt reads as 0.
-                        decQty = bmBase.ValFS(dbAdapter2.Item("Qty") & "")     '數量
+                        decQty = bmBase.ValFS(rsOrder.Item("Qty") & "")     '數量
                         decTotalQty = decTotalQty + bmBase.ValFS(decQty)
-                        decPrice = bmBase.ValFS(dbAdapter2.Item("Price") & "") '單價
-                        decAmt = bmBase.ValFS(dbAdapter2.Item("Amt") & "")     '金額
+                        decPrice = bmBase.ValFS(rsOrder.Item("Price") & "") '單價
+                        decAmt = bmBase.ValFS(rsOrder.Item("Amt") & "")     '金額
                         vLine = ""
                         vLine = vLine & sFDate & "|"
                         vLine = vLine & sShiftID & "|"
@@ -358,15 +358,15 @@ Partial Public Class fmAP301
                         vLine = vLine & decAmt & "|"
                         ' The 9 separators give 8 empty cells plus the ItemCode cell. Together
                         ' with the 9 cells before them, that makes the 18 columns of sGFormat2.
-                        vLine = vLine & "|||||||||" & dbAdapter2.Item("ItemCode") & ";"
+                        vLine = vLine & "|||||||||" & rsOrder.Item("ItemCode") & ";"
                         .AddTable(sGFormat2, sTitles, vLine, "", "", True)
                         fmBlank.AddFGLine(vLine)
-                        dbAdapter2.MoveNext()
+                        rsOrder.MoveNext()
                     End While
                     .TableBorder = VSPrinter8Lib.TableBorderSettings.tbTop
                     .TextAlign = VSPrinter8Lib.TextAlignSettings.taJustBottom
                     .FontSize = 8
-                    dbAdapter.MoveNext()
+                    rsCheck.MoveNext()
                 End While
 
                 'Show summary

@@ -213,7 +213,7 @@ ERR_HANDLE:
         End
     End Sub
 
-    Private Sub fmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub fmAP303_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call initForm()
     End Sub
 
