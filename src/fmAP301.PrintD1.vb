@@ -105,9 +105,9 @@ Partial Public Class fmAP301
                 bmADODB.vSQL = bmADODB.vSQL & " order by ShiftID, CheckNo "
                 rsCheck = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
                 While False = rsCheck.EOF
-                    ' Appending "" turns a NULL field into an empty string before CStr.
-                    sShiftID = CStr(rsCheck.Item("ShiftID") & "")
-                    sShift = CStr(rsCheck.Item("ShiftName") & "")
+                    ' Appending "" turns a NULL field into an empty string.
+                    sShiftID = rsCheck.Item("ShiftID") & ""
+                    sShift = rsCheck.Item("ShiftName") & ""
                     ' Rows arrive sorted by ShiftID, so a change of shift closes the previous
                     ' group. Its subtotal row and a new page come first, then the heading for the
                     ' new shift.
@@ -188,18 +188,18 @@ Partial Public Class fmAP301
                         fmBlank.AddFGLine(sBrief)
 
                     End If
-                    sCheckNo = CStr(rsCheck.Item("CheckNo") & "")
-                    sCustTotal = CStr(bmBase.ValFS(CStr(rsCheck.Item("CustTotal") & "")))        '入帳金額
-                    sService = CStr(bmBase.ValFS(CStr(rsCheck.Item("Service") & "")))        '服務費
-                    decCheckAmt = bmBase.ValFS(CStr(rsCheck.Item("CheckAmt") & ""))          '帳單金額
-                    decOrderAmt = bmBase.ValFS(CStr(rsCheck.Item("OrderAmt") & ""))        '原始金額
-                    decCashAmt = bmBase.ValFS(CStr(rsCheck.Item("CashAmt") & ""))         '實收現金
-                    dblAmt1 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt1") & ""))
-                    dblAmt2 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt2") & ""))
-                    dblAmt3 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt3") & ""))
-                    dblAmt4 = bmBase.ValFS(CStr(rsCheck.Item("PayAmt4") & ""))
-                    decDiscount = bmBase.ValFS(CStr(rsCheck.Item("Discount") & ""))        '折扣金額
-                    sVipNo = CStr(rsCheck.Item("VIPNo") & "")
+                    sCheckNo = rsCheck.Item("CheckNo") & ""
+                    sCustTotal = CStr(bmBase.ValFS(rsCheck.Item("CustTotal") & ""))        '入帳金額
+                    sService = CStr(bmBase.ValFS(rsCheck.Item("Service") & ""))        '服務費
+                    decCheckAmt = bmBase.ValFS(rsCheck.Item("CheckAmt") & "")          '帳單金額
+                    decOrderAmt = bmBase.ValFS(rsCheck.Item("OrderAmt") & "")        '原始金額
+                    decCashAmt = bmBase.ValFS(rsCheck.Item("CashAmt") & "")         '實收現金
+                    dblAmt1 = bmBase.ValFS(rsCheck.Item("PayAmt1") & "")
+                    dblAmt2 = bmBase.ValFS(rsCheck.Item("PayAmt2") & "")
+                    dblAmt3 = bmBase.ValFS(rsCheck.Item("PayAmt3") & "")
+                    dblAmt4 = bmBase.ValFS(rsCheck.Item("PayAmt4") & "")
+                    decDiscount = bmBase.ValFS(rsCheck.Item("Discount") & "")        '折扣金額
+                    sVipNo = rsCheck.Item("VIPNo") & ""
 
                     bmADODB.vSQL = "select * from orderh "
                     ' Only the first orderh row supplies the table name. No row leaves the column
@@ -209,7 +209,7 @@ Partial Public Class fmAP301
                     If rsTmp.EOF Then
                         sTableNames = ""
                     Else
-                        sTableNames = CStr(rsTmp.Item("TblName") & "")
+                        sTableNames = rsTmp.Item("TblName") & ""
                     End If
 
                     ' sCustTotal and sService are strings kept for printing. Adding them to
@@ -239,8 +239,8 @@ Partial Public Class fmAP301
 
                     While Not rsTmp.EOF
                         If sInvNoAll <> "" Then sInvNoAll = sInvNoAll & ","
-                        sInvNoAll = sInvNoAll & CStr(rsTmp("InvNo") & "")
-                        decInvAmt = decInvAmt + bmBase.ValFS(CStr(rsTmp("InvAmt") & ""))
+                        sInvNoAll = sInvNoAll & rsTmp("InvNo") & ""
+                        decInvAmt = decInvAmt + bmBase.ValFS(rsTmp("InvAmt") & "")
                         rsTmp.MoveNext()
                     End While
 
@@ -251,7 +251,7 @@ Partial Public Class fmAP301
                     If rsTmp.EOF Then
                         sCustNames = ""
                     Else
-                        sCustNames = CStr(rsTmp.Item("CustName") & "")
+                        sCustNames = rsTmp.Item("CustName") & ""
                     End If
 
 
@@ -266,7 +266,7 @@ Partial Public Class fmAP301
                     If rsTmp.EOF Then                        '金額減掉
                         dblDisCount = 0
                     Else
-                        dblDisCount = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & "")) * -1
+                        dblDisCount = bmBase.ValFS(rsTmp.Item("SumAmt") & "") * -1
                     End If
                     decTotalKPDecAmt = decTotalKPDecAmt + dblDisCount
 
@@ -278,7 +278,7 @@ Partial Public Class fmAP301
                     If rsCheck.EOF Then                        '金額減掉
                         dblAmt10 = 0
                     Else
-                        dblAmt10 = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & "")) * -1
+                        dblAmt10 = bmBase.ValFS(rsTmp.Item("SumAmt") & "") * -1
                     End If
                     decTotalPDecAmt = decTotalPDecAmt + dblAmt10
 
@@ -295,7 +295,7 @@ Partial Public Class fmAP301
                     If rsCheck.EOF Then                        '特殊服務費
                         decTotalSP = 0
                     Else
-                        decTotalSP = bmBase.ValFS(CStr(rsTmp.Item("SumAmt") & ""))
+                        decTotalSP = bmBase.ValFS(rsTmp.Item("SumAmt") & "")
                     End If
                     decSaveSP = decSaveSP + decTotalSP
 
@@ -339,9 +339,9 @@ Partial Public Class fmAP301
                     rsOrder = FitsDB.goFC.Execute(bmADODB.vSQL, 0)
                     .FontSize = 9
                     While Not rsOrder.EOF
-                        sOrderNo = CStr(rsOrder.Item("ListNo") & "")        '順序號
-                        sOrderTime = CStr(rsOrder.Item("OrderTime") & "")   '下單時間
-                        sItemName = CStr(rsOrder.Item("ItemName") & "")     '品項名稱
+                        sOrderNo = rsOrder.Item("ListNo") & ""        '順序號
+                        sOrderTime = rsOrder.Item("OrderTime") & ""   '下單時間
+                        sItemName = rsOrder.Item("ItemName") & ""     '品項名稱
                         ' A NULL Qty, Price or Amt reads as 0.
                         decQty = bmBase.ValFS(rsOrder.Item("Qty") & "")     '數量
                         decTotalQty = decTotalQty + bmBase.ValFS(decQty)

@@ -526,8 +526,8 @@ ERR_HANDLE:
                 lvCount = lvCount + 1
                 lvODRate = ""
 
-                lvPriceType = CStr(lvFitsRS.Item("PriceType") & "")
-                lvItemName = CStr(lvFitsRS.Item("ItemName") & "")
+                lvPriceType = lvFitsRS.Item("PriceType") & ""
+                lvItemName = lvFitsRS.Item("ItemName") & ""
 
                 lvItemTypeName = ""
                 ' Only the first TypeNo returned is used. An item sold under several menu types
@@ -541,11 +541,11 @@ ERR_HANDLE:
                 lvFitsRS1 = goFC.Execute(lspSQL)
 
                 If Not lvFitsRS1.EOF Then
-                    lvTargetTypeNo = CStr(lvFitsRS1.Item("TypeNo") & "")
+                    lvTargetTypeNo = lvFitsRS1.Item("TypeNo") & ""
                     lspSQL = "Select * From MenuType Where TypeNo = " & Val(lvTargetTypeNo)
                     lvFitsRS1 = goFC.Execute(lspSQL)
                     If Not lvFitsRS1.EOF Then
-                        lvItemTypeName = CStr(lvFitsRS1.Item("TypeName") & "")
+                        lvItemTypeName = lvFitsRS1.Item("TypeName") & ""
                     End If
 
                 End If
@@ -567,11 +567,11 @@ ERR_HANDLE:
                         ' type, the menu item or the price type is not found.
                         Select Case lvPriceType
                             Case "1"
-                                lvODRate = CStr(lvFitsRS1.Item("Price1") & "")
+                                lvODRate = lvFitsRS1.Item("Price1") & ""
                             Case "2"
-                                lvODRate = CStr(lvFitsRS1.Item("Price2") & "")
+                                lvODRate = lvFitsRS1.Item("Price2") & ""
                             Case "3"
-                                lvODRate = CStr(lvFitsRS1.Item("Price3") & "")
+                                lvODRate = lvFitsRS1.Item("Price3") & ""
                             Case Else
                                 lvODRate = ""
                         End Select
@@ -580,9 +580,9 @@ ERR_HANDLE:
 
                 End If
 
-                lvTQty = Val(CStr(lvFitsRS.Item("SumQty") & ""))
+                lvTQty = Val(lvFitsRS.Item("SumQty") & "")
 
-                lvTAmt = Val(CStr(lvFitsRS.Item("SumAmt") & ""))
+                lvTAmt = Val(lvFitsRS.Item("SumAmt") & "")
                 lvSumAmt = lvSumAmt + lvTAmt
                 ' Share of the filtered total to one decimal: 250 of 2000 gives 12.5.
                 lvPercent = lvTAmt * 100 / lvTotalOrderAmt
@@ -608,8 +608,8 @@ ERR_HANDLE:
                         lvTOQty_FITS = 0
                     Else
 
-                        lvTOQty_FITS = Val(CStr(lvFitsRSWork.Item("TQty") & ""))
-                        lvODQty_FITS = Val(CStr(lvFitsRSWork.Item("TODQty") & ""))
+                        lvTOQty_FITS = Val(lvFitsRSWork.Item("TQty") & "")
+                        lvODQty_FITS = Val(lvFitsRSWork.Item("TODQty") & "")
                     End If
 
                     If lvTOQty_FITS = 0 Then
@@ -827,10 +827,10 @@ ERR_HANDLE:
             lspFmt = "^650#<1500#>700#>950;"
             Do While Not lvFitsRS.EOF
                 lvCount = lvCount + 1
-                lvItemName = CStr(lvFitsRS.Item("ItemName") & "")
+                lvItemName = lvFitsRS.Item("ItemName") & ""
 
-                lvQty = Val(CStr(lvFitsRS.Item("SumQty") & ""))
-                lvAmt = Val(CStr(lvFitsRS.Item("SumAmt") & ""))
+                lvQty = Val(lvFitsRS.Item("SumQty") & "")
+                lvAmt = Val(lvFitsRS.Item("SumAmt") & "")
 
                 lvTAmt = lvTAmt + lvAmt
                 lvTQty = lvTQty + lvQty
@@ -1052,10 +1052,10 @@ ERR_HANDLE:
 
                 Do While Not lvFitsRS.EOF
                     lvCount = lvCount + 1
-                    lvItemName = CStr(lvFitsRS.Item("ItemName") & "")
+                    lvItemName = lvFitsRS.Item("ItemName") & ""
 
-                    lvQty = Val(CStr(lvFitsRS.Item("SumQty") & ""))
-                    lvAmt = Val(CStr(lvFitsRS.Item("SumAmt") & ""))
+                    lvQty = Val(lvFitsRS.Item("SumQty") & "")
+                    lvAmt = Val(lvFitsRS.Item("SumAmt") & "")
                     lvAmtTotal = lvAmtTotal + lvAmt
                     lvQtyTotal = lvQtyTotal + lvQty
                     lvList = ""
@@ -1334,7 +1334,7 @@ ERR_HANDLE:
 
         lvFitsRS = goFC.Execute(vSQL)
         If Not lvFitsRS.EOF Then
-            lvAmtTotal2 = ValFS(CStr(lvFitsRS.Item("TotalOrderAmt") & ""))
+            lvAmtTotal2 = ValFS(lvFitsRS.Item("TotalOrderAmt") & "")
         Else
             lvAmtTotal2 = 0
         End If
@@ -1369,8 +1369,8 @@ ERR_HANDLE:
         lvAmtTotalPre = 0
 
         Do While Not lvFitsRS.EOF
-            lvItemName = CStr(lvFitsRS.Item("ItemName") & "")
-            lvAmt = ValFS(CStr(lvFitsRS.Item("SumAmt") & ""))
+            lvItemName = lvFitsRS.Item("ItemName") & ""
+            lvAmt = ValFS(lvFitsRS.Item("SumAmt") & "")
 
             lvAmtTotalPre = lvAmtTotalPre + lvAmt
 
