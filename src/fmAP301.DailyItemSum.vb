@@ -18,7 +18,6 @@ Partial Public Class fmAP301
         Dim lvItmLen As Object
         Dim lvPriceCap As Object
         Dim lvPrice As Object
-        Dim lyEntdat As Integer = 0
 
         With moPrintForm.vsp
             Dim lvOPDate
